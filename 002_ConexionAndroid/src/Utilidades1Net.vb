@@ -310,7 +310,7 @@ FIN:
         For I = 1 To Len(Inpu)
             UWord = Asc(Mid$(Inpu, I, 1)) + Asc(Mid$(CKey, Ptr1, 1))
             If UWord > 255 Then UWord = UWord - 255
-            EndWord = EndWord & Chr$(UWord)
+            EndWord = EndWord & Chr(UWord)
             Ptr1 = Ptr1 + 1
             If Ptr1 > 2 ^ (Step1 + 1) Then
                 If Step1 = 6 Then
