@@ -2,7 +2,7 @@
 # Prepares this machine and the program folder given as $1 for running a program here, with the
 # stand-ins of stubs/ (see README): the databases made from the schemas when missing, the winspool
 # stand-in and the barcode font placeholder beside the program, the environment Mono needs, an X
-# display, CUPS with a cups-pdf queue for every printer in the impresoras table, www.google.es
+# display, CUPS with a cups-pdf queue for every printer in the impresoras table (stubs/cola-pdf.sh), www.google.es
 # pointed at this machine, and the xdg-open stand-in first on PATH. Meant to be sourced.
 raiz=$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)
 carpeta=$1
@@ -25,7 +25,5 @@ getent hosts www.google.es >/dev/null || echo "127.0.0.1 www.google.es" >> /etc/
 
 cupsd_activo() { LC_ALL=C lpstat -r 2>/dev/null | grep -q "is running"; }
 cupsd_activo || { /usr/sbin/cupsd; until cupsd_activo; do sleep 0.1; done; }
-for impresora in $(sqlite3 "$carpeta/hosteleria.mdb" "select distinct impresora from impresoras where impresora <> ''"); do
-    lpstat -p "$impresora" >/dev/null 2>&1 || \
-        lpadmin -p "$impresora" -v cups-pdf:/ -E -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd
-done
+sqlite3 "$carpeta/hosteleria.mdb" "select distinct impresora from impresoras where impresora <> ''" |
+    while read -r impresora; do "$raiz/stubs/cola-pdf.sh" "$impresora"; done

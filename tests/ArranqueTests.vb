@@ -4,7 +4,7 @@ Public Class ArranqueTests
 
     <SetUp>
     Public Sub Preparar()
-        BasesNuevas()
+        EntornoNuevo()
         Ejecutar("Informes.mdb", "insert into listadostemporal (list1, list2) values ('PROC1', 'DISCO1')")
     End Sub
 

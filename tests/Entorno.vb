@@ -1,20 +1,35 @@
 Imports Mono.Data.Sqlite
+Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' Datos de prueba: las bases de datos de los programas, hechas con los esquemas, en la carpeta
-''' del programa (Application.StartupPath, la de las pruebas).
+''' Lo que comparten las pruebas: las bases de datos de los programas, hechas con los esquemas, en
+''' la carpeta del programa (Application.StartupPath, la de las pruebas); los MsgBox y dialogos que
+''' abre el codigo; y lo que se imprime en las colas cups-pdf.
 ''' </summary>
 Public Module Entorno
 
     Public ReadOnly Carpeta As String = Application.StartupPath
+    Private ReadOnly CarpetaPdf As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
 
-    ''' <summary>Vuelve a crear vacias hosteleria.mdb, Informes.mdb, BDComandas.db y BD2017.db.</summary>
-    Public Sub BasesNuevas()
+    ''' <summary>Texto de cada MsgBox mostrado desde EntornoNuevo; cada uno se cierra al abrirse.</summary>
+    Public ReadOnly Mensajes As New List(Of String)
+    Private ReadOnly Esperas As New List(Of KeyValuePair(Of Type, Action(Of Form)))
+    Private WithEvents Vigilante As Timer
+
+    ''' <summary>
+    ''' Vuelve a crear vacias hosteleria.mdb, Informes.mdb, BDComandas.db y BD2017.db, y empieza a
+    ''' vigilar los MsgBox y dialogos (en el hilo de la prueba, que es el del bucle de mensajes).
+    ''' </summary>
+    Public Sub EntornoNuevo()
         For Each par As String In {"hosteleria.mdb:hosteleria", "Informes.mdb:Informes", "BDComandas.db:BDComandas", "BD2017.db:BD2017"}
             Dim archivo As String = Path.Combine(Carpeta, par.Split(":"c)(0))
             File.Delete(archivo)
             Ejecutar(archivo, File.ReadAllText(Path.Combine(Carpeta, "esquemas", par.Split(":"c)(1) & ".sql")))
         Next
+        Mensajes.Clear()
+        Esperas.Clear()
+        If Vigilante IsNot Nothing Then Vigilante.Dispose()
+        Vigilante = New Timer With {.Interval = 100, .Enabled = True}
     End Sub
 
     Public Sub Ejecutar(ByVal archivo As String, ByVal sql As String)
@@ -33,6 +48,63 @@ Public Module Entorno
             Using cmd As New SqliteCommand(sql, cn)
                 Return cmd.ExecuteScalar()
             End Using
+        End Using
+    End Function
+
+    ''' <summary>La proxima vez que se abra un formulario de tipo T (un dialogo), se le hace accion.</summary>
+    Public Sub CuandoSeAbra(Of T As Form)(ByVal accion As Action(Of T))
+        Esperas.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) accion(DirectCast(f, T))))
+    End Sub
+
+    Private Sub Vigilante_Tick(sender As Object, e As EventArgs) Handles Vigilante.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.GetType().FullName = "System.Windows.Forms.MessageBox+MessageBoxForm" Then
+                Mensajes.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                f.Close()
+            ElseIf f.Visible Then
+                Dim espera = Esperas.FirstOrDefault(Function(p) p.Key Is f.GetType())
+                If espera.Key IsNot Nothing Then
+                    Esperas.Remove(espera)
+                    espera.Value.Invoke(f)
+                End If
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Da a la impresora una cola cups-pdf con su nombre (stubs/cola-pdf.sh).</summary>
+    Public Sub ColaPdf(ByVal impresora As String)
+        Comando(Path.Combine(Carpeta, "..", "..", "..", "..", "stubs", "cola-pdf.sh"), impresora)
+    End Sub
+
+    ''' <summary>
+    ''' Hace accion y devuelve, por cola, el texto de los PDF que imprimio en ella (en el orden de
+    ''' los trabajos), cuando CUPS ha terminado con todos.
+    ''' </summary>
+    Public Function Impreso(ByVal accion As Action) As Dictionary(Of String, String)
+        Dim antes As New HashSet(Of String)(PdfsImpresos())
+        accion()
+        Dim limite As Date = Date.Now.AddSeconds(60)
+        While Comando("lpstat", "-o").Length > 0 And Date.Now < limite
+            Threading.Thread.Sleep(100)
+        End While
+        Dim textos As New Dictionary(Of String, String)
+        For Each pdf In PdfsImpresos().Where(Function(p) Not antes.Contains(p)).OrderBy(Function(p) CInt(Regex.Match(p, "job_(\d+)").Groups(1).Value))
+            Dim cola As String = Path.GetFileName(Path.GetDirectoryName(pdf))
+            textos(cola) = If(textos.ContainsKey(cola), textos(cola), "") & Comando("pdftotext", "-layout """ & pdf & """ -")
+        Next
+        Return textos
+    End Function
+
+    Private Function PdfsImpresos() As String()
+        Return If(Directory.Exists(CarpetaPdf), Directory.GetFiles(CarpetaPdf, "*.pdf", SearchOption.AllDirectories), New String() {})
+    End Function
+
+    Private Function Comando(ByVal programa As String, ByVal argumentos As String) As String
+        Dim info As New ProcessStartInfo(programa, argumentos) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p As Process = Process.Start(info)
+            Dim salida As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return salida
         End Using
     End Function
 
