@@ -472,7 +472,7 @@ Public Class ConexionNet
                 cambio = True
             End If
 
-            If Err() IsNot Nothing Then
+            If Err.Number <> 0 Then
                 If Trim(UCase$(dr(0))) = Trim(valorCampo) Then
                 Else
                     ValorAnterior1 = UCase$(dr(0))
@@ -495,7 +495,7 @@ Public Class ConexionNet
                     cambio = True
                 End If
 
-                If Err() IsNot Nothing Then
+                If Err.Number <> 0 Then
                     If Trim(UCase$(dr(1))) = Trim(valorCampo) Then
                     Else
                         ValorAnterior2 = UCase$(dr(1))
@@ -519,7 +519,7 @@ Public Class ConexionNet
                     cambio = True
                 End If
 
-                If Err() IsNot Nothing Then
+                If Err.Number <> 0 Then
                     If Trim(UCase$(dr(2))) = Trim(Valor(cadenaValores, DetalleModificacion3)) Then
                     Else
                         ValorAnterior3 = UCase$(dr(2))
@@ -552,7 +552,7 @@ Public Class ConexionNet
         indice = 0
 
         If UBound(vCadena) > 0 Then
-            Do While indice < UBound(vCadena) And Not salir
+            Do While indice <= UBound(vCadena) And Not salir
                 If Trim(UCase$(Split(vCadena(indice), "=")(0))) = UCase$(DetalleModificacion) Then
                     resultado = UCase$(Split(vCadena(indice), "=")(1))
                     resultado = Trim(resultado)
