@@ -176,11 +176,11 @@ Public Class ClasesCompartidasTests
 
     <TestCase("001"), TestCase("002")>
     Public Sub RedimensionarNet_ReducirResolucion_LlevaElFormularioDeSuMinimoALaPantallaYDeVuelta(ByVal programa As String)
-        Using f As New Form With {.Size = New Size(800, 600), .MinimumSize = New Size(800, 600)}, boton As New Button With {.Bounds = New Rectangle(100, 100, 100, 50)}
+        Using f As New Form With {.Size = New Size(400, 300), .MinimumSize = New Size(400, 300)}, boton As New Button With {.Bounds = New Rectangle(100, 100, 100, 50)}
             f.Controls.Add(boton)
             Redimensionar(programa).ReducirResolucion(f)
             Dim pantalla = Screen.PrimaryScreen.WorkingArea
-            Assert.That(boton.Width, [Is].EqualTo(CInt(100 * pantalla.Width / 800)))
+            Assert.That(boton.Width, [Is].EqualTo(CInt(100 * pantalla.Width / 400)))
             Assert.That(Valor("hosteleria.mdb", "select aumento_x || 'x' || aumento_y from Opciones_terminal"), [Is].EqualTo(f.Width & "x" & f.Height))
             Redimensionar(programa).ReducirResolucion(f)
             Assert.That(boton.Width, [Is].EqualTo(100))
@@ -265,7 +265,7 @@ Public Class ClasesCompartidasTests
                         flujo.Write(respuesta, 0, respuesta.Length)
                     End Using
                 End While
-            Catch ex As SocketException
+            Catch ex As Exception
             End Try
         End Sub
 
