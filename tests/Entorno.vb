@@ -100,12 +100,13 @@ Public Module Entorno
     End Function
 
     Private Function Comando(ByVal programa As String, ByVal argumentos As String) As String
+        ' Los programas llevan su propio System.Diagnostics.Process (stubs/Shell): el de System se
+        ' toma por reflexion para no nombrar el tipo.
         Dim info As New ProcessStartInfo(programa, argumentos) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using p As Process = Process.Start(info)
-            Dim salida As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return salida
-        End Using
+        Dim p As Object = GetType(ProcessStartInfo).Assembly.GetType("System.Diagnostics.Process").GetMethod("Start", {GetType(ProcessStartInfo)}).Invoke(Nothing, {info})
+        Dim salida As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return salida
     End Function
 
 End Module
