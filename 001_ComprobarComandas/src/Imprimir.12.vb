@@ -102,6 +102,7 @@ Partial Public Class Imprimir
                         End Select
                     Case 2, 5, 8
                         'Decena
+                        punto = "N"
                         Select Case Mid$(parteentera, cadndec, 1)
                             Case "1"
                                 'diez

@@ -230,7 +230,7 @@ Partial Public Class Imprimir
                             bd.GrabacionBD("update detalle_factura_temp set servido=" & Rs1("cantidad") & " where num_factura = " & NumVentaPD & " and codigo='" & Rs1("codigo").ToString().Replace("'", "''") & "'")
                             ' The zone is stored by name, not code. ReimpresionEnvioCocina reads
                             ' these lines back by filtering on that name.
-                            bd.GrabacionBD("insert into detalle_envios_cocina (idenvio, producto, zonaimpresion, cantidad) values (" & imp & ",'" & desProd.Replace("'", "''") & "','" & Replace(nomZonaPD, "'", "''") & "'," & totalimprimir & ")")
+                            bd.GrabacionBD("insert into detalle_envios_cocina (idenvio, numPedido, producto, zonaimpresion, cantidad) values (" & imp & "," & NumVentaPD & ",'" & desProd.Replace("'", "''") & "','" & Replace(nomZonaPD, "'", "''") & "'," & totalimprimir & ")")
                             str = LineaDetallesEnvioAcocina(abonoDetalle, numCaracteresPD, totalimprimir, " " & desProd)
                             lineaY = lineaY + sumaLinea
                             e.Graphics.DrawString(str, fontDetNegrita, Brushes.Black, lineaX, lineaY)
@@ -402,7 +402,7 @@ Partial Public Class Imprimir
 
         While Rs.Read = True
             impresion.Bold = True
-            str = LineaDetallesEnvioAcocina(False, numCaracteres, Rs("cantidad"), Rs("producto"))
+            str = LineaDetallesEnvioAcocina(False, numCaracteres, Rs("cantidad"), " " & Rs("producto"))
             impresion.EscribirLinea(str)
         End While
         Rs.Close()
@@ -472,10 +472,8 @@ Partial Public Class Imprimir
 
     Public Sub ImprimirBoleta(ByVal impresora As String, ByVal numCaracteres As Integer, ByVal numVenta As Long, ByVal entrega As String, ByVal cambio As String, secuenciaCorte As String, puerto As String)
 
-        ' The custom layout path uses logoTicket.Image, so logoTicket must be set whenever
-        ' disTicketOnOff is true.
         If disTicketOnOff = True Then
-            ImprimirTicketOnOff(impresora, numCaracteres, secuenciaCorte, numVenta, "cabecera_boleta", entrega, cambio, logoTicket.Image)
+            ImprimirTicketOnOff(impresora, numCaracteres, secuenciaCorte, numVenta, "cabecera_boleta", entrega, cambio, If(IsNothing(logoTicket), Nothing, logoTicket.Image))
         Else
             Dim imprimirCodBarras As Boolean = ImpCodBarras()
 
@@ -637,7 +635,7 @@ Partial Public Class Imprimir
     Public Sub ImprimirAlbaran(ByVal impresora As String, ByVal numCaracteres As Integer, ByVal numVenta As Long, secuenciaCorte As String, puerto As String)
 
         If disTicketOnOff = True Then
-            ImprimirTicketOnOff(impresora, numCaracteres, secuenciaCorte, numVenta, "cabecera_albaran", 0, 0, logoTicket.Image)
+            ImprimirTicketOnOff(impresora, numCaracteres, secuenciaCorte, numVenta, "cabecera_albaran", 0, 0, If(IsNothing(logoTicket), Nothing, logoTicket.Image))
         Else
             Dim imprimirCodBarras As Boolean = ImpCodBarras()
 
