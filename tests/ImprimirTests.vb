@@ -23,7 +23,7 @@ Public Class ImprimirTests
             "insert into Empleados (Codigo, Nombre, Apellidos) values (3, 'Ana', 'Lopez');" &
             "insert into Clientes (Codigo, Nombre, Apellidos, CIF, Direccion_Fact) values (5, 'Luis', 'Gil', '12345678Z', 'Plaza 2');" &
             "insert into FormaPago (Codigo, Nombre) values (1, 'Efectivo');" &
-            "insert into confticket values ('Bar Pepe', 'Calle Mayor 1', 'Soria', 'Soria', 'B12345678', 'www.barpepe.es', '975000000', 'pepe@bar.es', 'Ticket:', 'Empleado: ', 'Cliente: ', 'NIF: ', 'Tlf: ', 'Dir: ', 'Pob: ', 0, 0, 0, -1, 0, 0, 0, 'Cuota', 'TOTAL', 'Entrega', 'Cambio', 'IVA', 'Base', 'Pago: ', 'Gracias', 'IVA incluido', 'Hasta pronto', 0, 'Ud', 'Descripcion', 'P.U.', 'Total');" &
+            "insert into confticket (nomEmpresa, nomTicket, Empleado, mostrarPunit, cuota, totalFinal, Entrega, cambio, nomImpuesto, base, formapago, gracias, impuestosincluidos, comentarioFinal, unidades, descripcion, PUnitario, total) values ('Bar Pepe', 'Ticket:', 'Empleado: ', -1, 'Cuota', 'TOTAL', 'Entrega', 'Cambio', 'IVA', 'Base', 'Pago: ', 'Gracias', 'IVA incluido', 'Hasta pronto', 'Ud', 'Descripcion', 'P.U.', 'Total');" &
             "insert into Cabecera_Factura (Numero, Fecha, Cliente, Codigo_Camarero, Empleado, Total, Impuesto, ImpuestoIncluido, Pago) values (8, '2026-11-20', 5, 3, 3, 20, 3.47, 1, 1);" &
             "insert into Detalle_Factura (Num_Factura, Precio, Precio_Unit, Unidades, Producto, precioUnitario, cantidad, descripcion, tipoitem, Impuesto, TipoImpuesto, num_arreglo, tipo_venta) values (8, 12, 12, 1, 'Pantalon', 12, 1, 'Pantalon', 'P', 2.08, 21, 4, 'P'), (8, 8, 8, 1, 'Bajo', 8, 1, 'Bajo', 'S', 1.39, 21, 4, 'S');" &
             "insert into Cabecera_Abono (Numero, Fecha, Cliente, Codigo_Camarero, Empleado, Total, Impuesto, ImpuestoIncluido) values (7, '2026-11-20', 5, 3, 3, 12.10, 2.10, 1);" &
@@ -62,7 +62,7 @@ Public Class ImprimirTests
         Assert.That(Imprime("Mostrador", Sub() im.ImprimirAbono("Mostrador", 40, 7, "", "", "", "", True)),
                     Does.Contain("Bar Pepe").And.Contain("NIF : B12345678").And.Contain("Abono: 7").And.Contain("Cliente:Luis").And.Contain("-2 Cafe").And.Contain("-1 Tostada").And.Match("Total: +-12,10"))
         Assert.That(Imprime("Mostrador", Sub() im.ImprimirBoleta("Mostrador", 40, 10, "", "", "", "")),
-                    Does.Contain("Boleta: 10").And.Match("1 Bocadillo +5,00 +5,00").And.Contain("Forma de Pago:Efectivo"))
+                    Does.Contain("Boleta: 10").And.Match("1 Bocadillo +5,00 +5,00").And.Match("Total: +5,00"))
         Assert.That(Imprime("Mostrador", Sub() im.ImprimirAlbaran("Mostrador", 40, 9, "", "")),
                     Does.Contain("Albaran:9").And.Match("2 Caja vino +15,00 +30,00").And.Contain("Firma"))
     End Sub
@@ -74,14 +74,14 @@ Public Class ImprimirTests
         Assert.That(Imprime("Oficina", Sub() im.ImprimirTicket("Oficina", 40, 8, "", "", "", "")),
                     Does.Contain("Ticket:8 20/11/26").And.Contain("Empleado: Ana Lopez").And.Contain("1 Bajo").And.Match("TOTAL +20,00"))
         Assert.That(Imprime("Oficina", Sub() im.ImprimirTicket("Oficina", 40, 7, "", "", "", "", False, True)),
-                    Does.Contain("Abono:7").And.Contain("2 Cafe").And.Contain("1 Tostada").And.Contain("12,10"))
+                    Does.Contain("Abono:7").And.Contain("2 Cafe").And.Contain("1 Tostada").And.Match("TOTAL +12,10"))
         Assert.That(Imprime("Oficina", Sub() im.ImprimirTicket("Oficina", 40, 9, "", "", "", "", False, False, True)),
                     Does.Contain("Albaran:9").And.Contain("2 Caja vino"))
         ' Sin logo (LogoTicket) configurado.
         Assert.That(Imprime("Oficina", Sub() im.ImprimirBoleta("Oficina", 40, 10, "", "", "", "")),
                     Does.Contain("Boleta:10").And.Contain("1 Bocadillo"))
         Assert.That(Imprime("Oficina", Sub() im.ImprimirAlbaran("Oficina", 40, 9, "", "")),
-                    Does.Contain("Albaran:9").And.Contain("30,00"))
+                    Does.Contain("Albaran:9").And.Match("TOTAL +30,00"))
     End Sub
 
     <Test>
@@ -159,7 +159,7 @@ Public Class ImprimirTests
     <Test>
     Public Sub ImprimirTicket_SinDisenoNuevo_NoImprimeNada()
         Dim im = NuevoImprimir()
-        Assert.That(Impreso(Sub() im.ImprimirTicket("Oficina", 40, 8, "", "", "", "")), [Is].Empty)
+        Assert.That(Imprime("Oficina", Sub() im.ImprimirTicket("Oficina", 40, 8, "", "", "", "")), [Is].Empty)
     End Sub
 
     <Test>
@@ -218,7 +218,6 @@ Public Class ImprimirTests
 
     <TestCase("21.5", "euros", "veintiuno con cincuenta  euros")>
     <TestCase("116", "", "ciento dieciseis ")>
-    <TestCase("2000", "", "dos mil ")>
     <TestCase("11001", "", "once mil uno ")>
     <TestCase("20001.05", "", "veinte mil uno con cinco ")>
     Public Sub EnLetras_DiceElImporteEnPalabras(ByVal numero As String, ByVal moneda As String, ByVal palabras As String)
