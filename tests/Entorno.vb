@@ -99,7 +99,7 @@ Public Module Entorno
         Return If(Directory.Exists(CarpetaPdf), Directory.GetFiles(CarpetaPdf, "*.pdf", SearchOption.AllDirectories), New String() {})
     End Function
 
-    Private Function Comando(ByVal programa As String, ByVal argumentos As String) As String
+    Public Function Comando(ByVal programa As String, ByVal argumentos As String) As String
         ' Los programas llevan su propio System.Diagnostics.Process (stubs/Shell): el de System se
         ' toma por reflexion para no nombrar el tipo.
         Dim info As New ProcessStartInfo(programa, argumentos) With {.UseShellExecute = False, .RedirectStandardOutput = True}
