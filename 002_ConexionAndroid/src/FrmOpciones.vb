@@ -142,7 +142,7 @@ Public Class FrmOpciones
                         Dim numEnvio As Long = ObtenerNumEnvio()
                         ' The script starts with the shipment number. Every statement after it
                         ' ends with "|" as the separator.
-                        CadenaAEnviar += numEnvio & "|"
+                        CadenaAEnviar = numEnvio & "|"
 
                         CadenaAEnviar += "delete from relacionesFijas where indice='exportacion'|"
                         CadenaAEnviar += "insert into relacionesfijas (indice, daton) values ('exportacion'," & numEnvio & ")|"
@@ -534,7 +534,7 @@ Public Class FrmOpciones
             Dim identificador As String = dr.Item("identificador")
             Dim fecha As String = dr.Item("fecha")
             Dim num_factura As Integer = dr.Item("num_factura")
-            Dim consulta2 As String = "insert into dispositivosmoviles values(''" & identificador & "''," & num_factura & ",''" & fecha & "'')|"
+            Dim consulta2 As String = "insert into dispositivosmoviles values('" & identificador & "'," & num_factura & ",'" & fecha & "')|"
             CadenaAEnviar += consulta2
         End While
         dr.Close()
