@@ -82,7 +82,7 @@ Public Class ConexionAndroidTests
 
     ' --- 3. Abrir las paginas de descarga (frmPrincipal, Google Play y Google Drive)
 
-    <Test, Ignore("Mono 6.8 de Debian no llega a ejecutar xdg-open en Process.Start(URL): lo busca en PATH y falla con 'Cannot find the specified file'")>
+    <Test>
     Public Sub PaginasDeDescarga_SeEntreganAlAbridorDelSistema()
         Dim registro As String = Path.Combine(Carpeta, "xdg-open.urls")
         File.Delete(registro)
@@ -246,18 +246,16 @@ Public Class ConexionAndroidTests
     Private Function EnPantalla(Of T As Form)(ByVal abrir As Action, ByVal accion As Action(Of T)) As Boolean
         Dim fallo As ExceptionDispatchInfo = Nothing
         Dim cerrada As Boolean
-        ' La accion va fuera del Tick que vigila los dialogos, para que este cierre los MsgBox que ella abra.
-        CuandoSeAbra(Of T)(Sub(f) f.BeginInvoke(New MethodInvoker(
-            Sub()
-                Try
-                    accion(f)
-                Catch ex As Exception
-                    fallo = ExceptionDispatchInfo.Capture(ex)
-                End Try
-                DirectCast(f.Controls.Find("bt_salir", True)(0), Button).PerformClick()
-                cerrada = Not f.Visible
-                If Not cerrada Then f.DialogResult = DialogResult.Abort
-            End Sub)))
+        CuandoSeAbra(Of T)(Sub(f)
+                               Try
+                                   accion(f)
+                               Catch ex As Exception
+                                   fallo = ExceptionDispatchInfo.Capture(ex)
+                               End Try
+                               DirectCast(f.Controls.Find("bt_salir", True)(0), Button).PerformClick()
+                               cerrada = Not f.Visible
+                               If Not cerrada Then f.DialogResult = DialogResult.Abort
+                           End Sub)
         abrir()
         If fallo IsNot Nothing Then fallo.Throw()
         Return cerrada

@@ -65,7 +65,8 @@ Public Module Entorno
                 Dim espera = Esperas.FirstOrDefault(Function(p) p.Key Is f.GetType())
                 If espera.Key IsNot Nothing Then
                     Esperas.Remove(espera)
-                    espera.Value.Invoke(f)
+                    ' Fuera de este Tick, para que se cierren los MsgBox que abra la accion.
+                    f.BeginInvoke(New MethodInvoker(Sub() espera.Value.Invoke(f)))
                 End If
             End If
         Next
