@@ -225,6 +225,7 @@ Partial Class FrmMantenimiento
         Me.gridCorreos2.Name = "gridCorreos2"
         Me.gridCorreos2.ReadOnly = True
         Me.gridCorreos2.RowHeadersVisible = False
+        Me.gridCorreos2.RowTemplate.Height = 30
         Me.gridCorreos2.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.gridCorreos2.Size = New System.Drawing.Size(857, 169)
         Me.gridCorreos2.TabIndex = 59
@@ -324,6 +325,7 @@ Partial Class FrmMantenimiento
         Me.gridCorreos.Name = "gridCorreos"
         Me.gridCorreos.ReadOnly = True
         Me.gridCorreos.RowHeadersVisible = False
+        Me.gridCorreos.RowTemplate.Height = 30
         Me.gridCorreos.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.gridCorreos.Size = New System.Drawing.Size(857, 169)
         Me.gridCorreos.TabIndex = 57
