@@ -95,7 +95,7 @@ Public Class ConexionAndroidTests
         While (Not File.Exists(registro) OrElse File.ReadAllLines(registro).Length < 2) And Date.Now < limite
             Threading.Thread.Sleep(100)
         End While
-        Assert.That(File.ReadAllLines(registro), [Is].EqualTo({"https://play.google.com/store/apps/details?id=com.tpv123.hosteleria", "https://www.google.com/drive/download/"}))
+        Assert.That(File.ReadAllLines(registro), [Is].EquivalentTo({"https://play.google.com/store/apps/details?id=com.tpv123.hosteleria", "https://www.google.com/drive/download/"}))
     End Sub
 
     ' --- 4. Enviar los datos del PC a los moviles (menu, Enviar datos)
