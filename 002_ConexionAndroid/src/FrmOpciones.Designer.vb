@@ -99,7 +99,7 @@ Partial Class FrmOpciones
         Me.lblAltacomandas.Cursor = System.Windows.Forms.Cursors.Hand
         Me.lblAltacomandas.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.lblAltacomandas.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.lblAltacomandas.ForeColor = System.Drawing.SystemColors.ActiveCaptionText
+        Me.lblAltacomandas.ForeColor = System.Drawing.SystemColors.ControlText
         Me.lblAltacomandas.Location = New System.Drawing.Point(342, 252)
         Me.lblAltacomandas.Name = "lblAltacomandas"
         Me.lblAltacomandas.Size = New System.Drawing.Size(391, 60)
@@ -165,7 +165,7 @@ Partial Class FrmOpciones
         Me.Button1.Cursor = System.Windows.Forms.Cursors.Hand
         Me.Button1.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.Button1.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button1.ForeColor = System.Drawing.SystemColors.ActiveCaptionText
+        Me.Button1.ForeColor = System.Drawing.SystemColors.ControlText
         Me.Button1.Location = New System.Drawing.Point(342, 409)
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(391, 60)
@@ -191,7 +191,7 @@ Partial Class FrmOpciones
         Me.lblRegistro.Cursor = System.Windows.Forms.Cursors.Hand
         Me.lblRegistro.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.lblRegistro.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.lblRegistro.ForeColor = System.Drawing.SystemColors.ActiveCaptionText
+        Me.lblRegistro.ForeColor = System.Drawing.SystemColors.ControlText
         Me.lblRegistro.Location = New System.Drawing.Point(342, 475)
         Me.lblRegistro.Name = "lblRegistro"
         Me.lblRegistro.Size = New System.Drawing.Size(391, 60)
@@ -219,7 +219,7 @@ Partial Class FrmOpciones
         Me.lblMantenimiento.Cursor = System.Windows.Forms.Cursors.Hand
         Me.lblMantenimiento.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.lblMantenimiento.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.lblMantenimiento.ForeColor = System.Drawing.SystemColors.ActiveCaptionText
+        Me.lblMantenimiento.ForeColor = System.Drawing.SystemColors.ControlText
         Me.lblMantenimiento.Location = New System.Drawing.Point(342, 330)
         Me.lblMantenimiento.Name = "lblMantenimiento"
         Me.lblMantenimiento.Size = New System.Drawing.Size(391, 60)

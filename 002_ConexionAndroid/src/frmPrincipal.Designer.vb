@@ -447,7 +447,7 @@ Partial Class frmPrincipal
         Me.lblAltacomandas.Cursor = System.Windows.Forms.Cursors.Hand
         Me.lblAltacomandas.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.lblAltacomandas.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.lblAltacomandas.ForeColor = System.Drawing.SystemColors.ActiveCaptionText
+        Me.lblAltacomandas.ForeColor = System.Drawing.SystemColors.ControlText
         Me.lblAltacomandas.Location = New System.Drawing.Point(920, 103)
         Me.lblAltacomandas.Name = "lblAltacomandas"
         Me.lblAltacomandas.Size = New System.Drawing.Size(495, 60)
