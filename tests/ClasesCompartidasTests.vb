@@ -49,7 +49,7 @@ Public Class ClasesCompartidasTests
 
         Dim dr = bd.ConsultaBD("select * from Cabecera_Factura_Temp where Numero = 7")
         Assert.That(dr.Read())
-        Assert.That({dr("Fecha"), dr("Mesa"), dr("Total"), dr("ImpuestoIncluido"), dr("Observaciones")}, [Is].EqualTo({"15/12/2026", 4, 2.5, True, "sin sal, l´agua"}))
+        Assert.That({dr("Fecha"), dr("Mesa"), dr("Total"), dr("ImpuestoIncluido"), dr("Observaciones")}, [Is].EqualTo(New Object() {New Date(2026, 12, 15), 4, 2.5, True, "sin sal, l´agua"}))
         Assert.That(bd.ConsultaBD_DataTable("select Numero from Cabecera_Factura_Temp").Rows.Count, [Is].EqualTo(1))
         Assert.That(bd.GrabacionBD("update Cabecera_Factura_Temp set Mesa = 5"), [Is].EqualTo(1))
         Assert.That(bd.GrabacionBD("update TablaQueNoExiste set Mesa = 5"), [Is].EqualTo(0))
