@@ -9,7 +9,7 @@ Imports System.Text.RegularExpressions
 Public Module Entorno
 
     Public ReadOnly Carpeta As String = Application.StartupPath
-    Private ReadOnly CarpetaPdf As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+    Public ReadOnly CarpetaPdf As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
 
     ''' <summary>Texto de cada MsgBox mostrado desde EntornoNuevo; cada uno se cierra al abrirse.</summary>
     Public ReadOnly Mensajes As New List(Of String)

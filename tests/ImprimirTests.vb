@@ -148,7 +148,7 @@ Public Class ImprimirTests
 
     ''' <summary>Imagenes que lista pdfimages en el PDF del ultimo trabajo de la cola.</summary>
     Private Function ImagenesDelUltimoPdf(ByVal cola As String) As Integer
-        Dim pdf = Directory.GetFiles(Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF", cola), "*.pdf").OrderBy(Function(p) CInt(Regex.Match(p, "job_(\d+)").Groups(1).Value)).Last()
+        Dim pdf = Directory.GetFiles(Path.Combine(CarpetaPdf, cola), "*.pdf").OrderBy(Function(p) CInt(Regex.Match(p, "job_(\d+)").Groups(1).Value)).Last()
         Return Comando("pdfimages", "-list """ & pdf & """").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length - 2
     End Function
 
