@@ -10,13 +10,6 @@ Public Class ComprobarComandasTests
 
     Private ReadOnly Drive As String = Path.Combine(Carpeta, "drive")
 
-    <OneTimeSetUp>
-    Public Sub Colas()
-        ColaPdf("Barra")
-        ColaPdf("Cocina")
-        ColaPdf("Caja")
-    End Sub
-
     ''' <summary>
     ''' El terminal TER001 de este disco con sus impresoras de barra, cocina y tickets (y otro
     ''' terminal que imprime todo en Caja), la carta, el salon y sus mesas.

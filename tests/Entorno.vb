@@ -72,12 +72,7 @@ Public Module Entorno
         Next
     End Sub
 
-    ''' <summary>Da a la impresora una cola cups-pdf con su nombre (stubs/cola-pdf.sh).</summary>
-    Public Sub ColaPdf(ByVal impresora As String)
-        Comando(Path.Combine(Carpeta, "..", "..", "..", "..", "stubs", "cola-pdf.sh"), impresora)
-    End Sub
-
-    ''' <summary>
+        ''' <summary>
     ''' Hace accion y devuelve, por cola, el texto de los PDF que imprimio en ella (en el orden de
     ''' los trabajos), cuando CUPS ha terminado con todos.
     ''' </summary>

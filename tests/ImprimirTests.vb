@@ -4,7 +4,7 @@ Imports ComprobarComandas
 
 ''' <summary>
 ''' Las llamadas de impresion de Imprimir (001) sobre un Imprimir hecho como lo hace Form1, con un
-''' documento de cada clase en hosteleria. Colas: Mostrador (disenos de texto, por winspool),
+''' documento de cada clase en hosteleria. Colas (las hace test.sh): Mostrador (disenos de texto, por winspool),
 ''' Oficina (diseno dibujado NUEVO) y Almacen (cocina e imagenes).
 ''' </summary>
 <TestFixture>
@@ -15,9 +15,6 @@ Public Class ImprimirTests
     <SetUp>
     Public Sub Preparar()
         EntornoNuevo()
-        For Each cola In {"Mostrador", "Oficina", "Almacen"}
-            ColaPdf(cola)
-        Next
         Ejecutar("hosteleria.mdb",
             "insert into Opciones (identificador, nombre, direccion, poblacion, provincia, cif, telefono, nomImpuesto, idfiscal) values ('DISCO1', 'Bar Pepe', 'Calle Mayor 1', 'Soria', 'Soria', 'B12345678', '975000000', 'IVA', 'NIF');" &
             "insert into Empleados (Codigo, Nombre, Apellidos) values (3, 'Ana', 'Lopez');" &
