@@ -81,11 +81,15 @@ Public Class ComprobarComandasTests
     <Test>
     Public Sub Tic_ImprimeEnBarraYCocinaDeEsteTerminalLasUnidadesSinServir()
         VentaAbierta()
-        ' El movil manda la cabecera sin impuesto, una Cerveza mas en su linea y una Ensalada nueva.
-        Comanda("comanda2.txt", "insert into Cabecera_Factura_Temp_Android (Mesa, Camarero, Codigo_Camarero, Zona_Venta, Total) values (5, 'Juan', 1, 1, 35.5)", Linea(5, 101, "Cerveza", 3, "2.5"), Linea(5, 202, "Ensalada", 2, "8"))
+        ' El movil manda la cabecera sin impuesto, con la nota de barra [entre corchetes] y la de
+        ' cocina, una Cerveza mas en su linea y una Ensalada nueva.
+        Comanda("comanda2.txt", "insert into Cabecera_Factura_Temp_Android (Mesa, Camarero, Codigo_Camarero, Zona_Venta, Total, Observaciones) values (5, 'Juan', 1, 1, 35.5, '[sin hielo]poco hecho')", Linea(5, 101, "Cerveza", 3, "2.5"), Linea(5, 202, "Ensalada", 2, "8"))
         Dim impreso = Tic()
         Assert.That(impreso("Barra"), Does.Contain("Envio-1- Barra").And.Contain("Nro. Pedido:41").And.Contain("Empleado:Juan").And.Contain("Mesa:Mesa 5 -> Terraza").And.Match("\n1 Cerveza").And.Not.Contain("Paella"))
         Assert.That(impreso("Cocina"), Does.Contain("Envio-2- Cocina").And.Match("\n2 Ensalada").And.Not.Contain("Paella").And.Not.Contain("Cerveza"))
+        Assert.That(impreso("Barra"), Does.Contain("sin hielo").And.Not.Contain("poco hecho"))
+        Assert.That(impreso("Cocina"), Does.Contain("poco hecho").And.Not.Contain("sin hielo"))
+        Assert.That(Dato("select Observaciones from Cabecera_Factura_Temp"), [Is].Empty)
         Assert.That(impreso.ContainsKey("Caja"), [Is].False)
         Assert.That(Dato("select group_concat(Codigo || ' ' || Unidades || ' ' || Servido, ', ') from Detalle_Factura_Temp where Num_Factura = 41"), [Is].EqualTo("101 3.0 3.0, 201 1.0 1.0, 202 2.0 2.0"))
         Assert.That(Dato("select group_concat(Numero || ' ' || Total || ' ' || Impuesto || ' ' || EnviadoCocina) from Cabecera_Factura_Temp"), [Is].EqualTo("41 35.5 0.0 1"))

@@ -67,9 +67,11 @@ Public Class ImprimirTests
     <Test>
     Public Sub DocumentosDeVenta_DisenoNuevo_ImprimenVentaAbonoAlbaranYBoleta()
         DisenoNuevo()
+        ' Con el total en letras, en la moneda de Opciones.
+        Ejecutar("hosteleria.mdb", "update confticket set mostrarTotalLetras = -1; update Opciones set Moneda = 'euros'")
         Dim im = NuevoImprimir()
         Assert.That(Imprime("Oficina", Sub() im.ImprimirTicket("Oficina", 40, 8, "", "", "", "")),
-                    Does.Contain("Ticket:8 20/11/26").And.Contain("Empleado: Ana Lopez").And.Contain("1 Bajo").And.Match("TOTAL +20,00"))
+                    Does.Contain("Ticket:8 20/11/26").And.Contain("Empleado: Ana Lopez").And.Contain("1 Bajo").And.Match("TOTAL +20,00").And.Contain("veinte euros"))
         Assert.That(Imprime("Oficina", Sub() im.ImprimirTicket("Oficina", 40, 7, "", "", "", "", False, True)),
                     Does.Contain("Abono:7").And.Contain("2 Cafe").And.Contain("1 Tostada").And.Match("TOTAL +12,10"))
         Assert.That(Imprime("Oficina", Sub() im.ImprimirTicket("Oficina", 40, 9, "", "", "", "", False, False, True)),
@@ -78,7 +80,7 @@ Public Class ImprimirTests
         Assert.That(Imprime("Oficina", Sub() im.ImprimirBoleta("Oficina", 40, 10, "", "", "", "")),
                     Does.Contain("Boleta:10").And.Contain("1 Bocadillo"))
         Assert.That(Imprime("Oficina", Sub() im.ImprimirAlbaran("Oficina", 40, 9, "", "")),
-                    Does.Contain("Albaran:9").And.Match("TOTAL +30,00"))
+                    Does.Contain("Albaran:9").And.Match("TOTAL +30,00").And.Match("Firma\n-{37}\n\d\d/\d\d/\d{4} +\d\d:\d\d"))
     End Sub
 
     <Test>
@@ -109,7 +111,7 @@ Public Class ImprimirTests
     <Test>
     Public Sub ReimpresionEnvioCocina_ReimprimeLasLineasDeEseEnvio()
         Ejecutar("hosteleria.mdb", "insert into Productos (Codigo, Hechoen) values (1, 2), (2, 2);" &
-            "insert into Cabecera_Factura_Temp (Numero, Mesa) values (20, 4);" &
+            "insert into Cabecera_Factura_Temp (Numero, Mesa) values (20, 4);" & "insert into mesas (codigo, NumMesa) values (4, 14);" &
             "insert into Detalle_Factura_Temp (Num_Factura, Codigo, Producto, Unidades) values (20, 1, 'Cafe', 2);")
         Dim im = NuevoImprimir()
         Imprime("Almacen", Sub() im.imprimirEnvioCocina(40, 20, 2, "Almacen", 2, "Cocina", 4, "4", "Salon", "Ana"))
@@ -117,7 +119,23 @@ Public Class ImprimirTests
         Imprime("Almacen", Sub() im.imprimirEnvioCocina(40, 20, 2, "Almacen", 2, "Cocina", 4, "4", "Salon", "Ana"))
 
         Assert.That(Imprime("Almacen", Sub() im.ReimpresionEnvioCocina(40, 20, 2, "Almacen", 1, 2, "Cocina", "Salon")),
-                    Does.Contain("Reimpresion").And.Contain("Envio-1- Cocina").And.Contain("Empleado:Ana").And.Contain("2 Cafe").And.Not.Contain("Tostada"))
+                    Does.Contain("Reimpresion").And.Contain("Envio-1- Cocina").And.Contain("Empleado:Ana").And.Contain("Mesa:14 -> Salon").And.Contain("2 Cafe").And.Not.Contain("Tostada"))
+    End Sub
+
+    ''' <summary>
+    ''' La barra imprime de la nota de la venta lo que va entre [ y ], donde esten, y deja en la
+    ''' venta para la cocina lo que sigue al ultimo ]; sin corchetes no imprime nota y la deja entera.
+    ''' </summary>
+    <TestCase("alergia frutos secos", "", "alergia frutos secos")>
+    <TestCase("mesa [sin hielo]poco hecho", "sin hielo", "poco hecho")>
+    Public Sub EnvioABarra_ImprimeSuParteDeLaNota(ByVal nota As String, ByVal impresa As String, ByVal queda As String)
+        Ejecutar("hosteleria.mdb", "insert into Productos (Codigo, Hechoen) values (1, 1);" &
+            "insert into Cabecera_Factura_Temp (Numero, Mesa, Android, Observaciones) values (20, 4, 1, '" & nota & "');" &
+            "insert into Detalle_Factura_Temp (Num_Factura, Codigo, Producto, Unidades) values (20, 1, 'Agua', 1);")
+        Dim texto = Imprime("Almacen", Sub() NuevoImprimir().imprimirEnvioCocina(40, 20, 2, "Almacen", 1, "Barra", 4, "4", "Salon", "Ana"))
+        Assert.That(texto, Does.Contain("1 Agua").And.Contain("Observaciones *****"))
+        Assert.That(texto.Substring(texto.IndexOf("Observaciones *****") + 19).Trim(), [Is].EqualTo(impresa))
+        Assert.That(Valor("hosteleria.mdb", "select Observaciones from Cabecera_Factura_Temp"), [Is].EqualTo(queda))
     End Sub
 
     <Test>
@@ -130,6 +148,7 @@ Public Class ImprimirTests
         ' Sin puerto no corta.
         Assert.That(Imprime("Mostrador", Sub() im.ImprimirCaracteresImpresora("Mostrador", "29|86|66|0|0", "")), Does.Not.Contain("VB"))
         Assert.That(Imprime("Mostrador", Sub() im.CortarTicket("Mostrador", "29|86|66|0|0", "")).Trim(), [Is].EqualTo("VB"))
+        Assert.That(Imprime("Mostrador", Sub() im.CortarTicket("Mostrador", "29|86|65", "")).Trim(), [Is].EqualTo("VA"))
     End Sub
 
     <Test>
@@ -215,6 +234,8 @@ Public Class ImprimirTests
     <TestCase("116", "", "ciento dieciseis ")>
     <TestCase("11001", "", "once mil uno ")>
     <TestCase("20001.05", "", "veinte mil uno con cinco ")>
+    <TestCase("1100000", "", "un millón cien mil ")>
+    <TestCase("2000500", "", "dos millones quinientos ")>
     Public Sub EnLetras_DiceElImporteEnPalabras(ByVal numero As String, ByVal moneda As String, ByVal palabras As String)
         Assert.That(NuevoImprimir().EnLetras(numero, moneda), [Is].EqualTo(palabras))
     End Sub

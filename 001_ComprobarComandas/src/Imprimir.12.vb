@@ -287,14 +287,9 @@ Partial Public Class Imprimir
                 'Veo -quizas- si se ponen miles
                 If n = 4 Then
                     ' With six digits or fewer, "mil" is always added at this position. For longer
-                    ' numbers it depends on characters 4 to 6 counted from the left.
-                    If Mid$(parteentera, 6, 1) <> "0" Or _
-                        Mid$(parteentera, 5, 1) <> "0" Or _
-                        Mid$(parteentera, 4, 1) <> "0" Or _
-                        (Mid$(parteentera, 6, 1) = "0" And _
-                         Mid$(parteentera, 5, 1) = "0" And _
-                         Mid$(parteentera, 4, 1) = "0" And _
-                         Len(parteentera) <= 6) Then
+                    ' numbers it depends on the thousands group, the three digits up to this one.
+                    If Right$(Left$(parteentera, cadndec), 3) <> "000" Or _
+                         Len(parteentera) <= 6 Then
                         literal = literal + "mil "
                     End If
                 End If

@@ -575,7 +575,7 @@ Partial Public Class Imprimir
         If LCase(tablaPD) = "cabecera_factura_temp" Then
             imprimirCodBarras = False
         ElseIf LCase(tablaPD) = "cabecera_albaran" Then
-            linea = linea & vbCrLf
+            linea = vbCrLf
             linea = linea & vbCrLf
             linea = linea & vbCrLf
             linea = linea & "Firma" & vbCrLf
@@ -586,6 +586,10 @@ Partial Public Class Imprimir
                 horaF = " " & horaF
             Loop
             linea = linea & fechaF & horaF & vbCrLf
+            lineaEnHoja = lineaEnHoja + incEnter
+            e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
+            lineaEnHoja = lineaEnHoja + incEnter * (linea.Split(Chr(13)).Length - 1)
+            linea = ""
 
         Else
             posEnHoja = e.PageSettings.PrintableArea.Width / 2

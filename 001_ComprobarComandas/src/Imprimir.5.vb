@@ -12,17 +12,17 @@ Partial Public Class Imprimir
         Dim c4 As String = ""
         Dim c5 As String = ""
 
-        If UBound(Split(secuencia, "|")) > 0 Then
+        If UBound(Split(secuencia, "|")) >= 0 Then
             c1 = Split(secuencia, "|")(0)
         End If
-        If UBound(Split(secuencia, "|")) > 1 Then
+        If UBound(Split(secuencia, "|")) >= 1 Then
             c2 = Split(secuencia, "|")(1)
         End If
-        If UBound(Split(secuencia, "|")) > 2 Then
+        If UBound(Split(secuencia, "|")) >= 2 Then
             c3 = Split(secuencia, "|")(2)
         End If
 
-        If UBound(Split(secuencia, "|")) > 3 Then
+        If UBound(Split(secuencia, "|")) >= 3 Then
             c4 = Split(secuencia, "|")(3)
         End If
 

@@ -8,8 +8,8 @@ Partial Public Class Imprimir
     ''' <summary>
     ''' PrintPage handler for one kitchen send. It prints only the products of sale NumVentaPD whose
     ''' preparation zone is codZonaPD. While drawing, it also writes to the database: it adds a send
-    ''' header, marks units as served, records each printed line and clears the observations.
-    ''' Running it again for the same sale and zone therefore finds nothing new to print.
+    ''' header, marks units as served, records each printed line and takes its part out of the
+    ''' observations. Running it again for the same sale and zone therefore finds nothing new to print.
     ''' </summary>
     Private Sub pd_ImprimirCocinaPD(ByVal sender As Object, ByVal e As PrintPageEventArgs)
 
@@ -270,14 +270,16 @@ Partial Public Class Imprimir
 
                         Dim indiceObserv As Integer
                         Dim indiceObserv2 As Integer
+                        Dim resto As String = ""
                         ' Zone 1 takes the text between the first "[" and the first "]". For "[sin
                         ' sal]resto", the brackets are at 1 and 9, so Mid(s, 2, 7) gives "sin
-                        ' sal". The length equals the bracket contents only when "[" is the first
-                        ' character.
+                        ' sal", and "resto" is left for the other zones. A text with no brackets
+                        ' gives nothing here.
                         If codZonaPD = 1 Then 'Si es comida rapida
                             indiceObserv = InStr(observ, "[")
                             indiceObserv2 = InStr(observ, "]")
-                            observ = Mid(observ, indiceObserv + 1, indiceObserv2 - 2)
+                            resto = Mid(observ, InStrRev(observ, "]", -1) + 1)
+                            observ = If(indiceObserv > 0 And indiceObserv2 > indiceObserv, Mid(observ, indiceObserv + 1, indiceObserv2 - indiceObserv - 1), "")
                             observ = observ
                         Else 'Imprimimos lo que se puso para producció
                             ' Other zones take the text after the last "]". For "[a]b c", that
@@ -293,9 +295,12 @@ Partial Public Class Imprimir
                             str = observacion
                             lineaY = lineaY + sumaLinea
                             e.Graphics.DrawString(str, fontDetNegrita, Brushes.Black, lineaX, lineaY)
-                            ' The observations are cleared for the whole sale once this zone
-                            ' prints them. Zones printed later for the same sale find them empty.
-                            bd.GrabacionBD("update cabecera_factura_temp set observaciones='' where numero =" & NumVentaPD)
+                            ' Once this zone prints its part, the sale keeps only what is left
+                            ' for the others: the text after the last "]" after zone 1, nothing
+                            ' after any other zone.
+                            Dim cmdObserv As New OleDbCommand("update cabecera_factura_temp set observaciones=? where numero =" & NumVentaPD, bd._conexion)
+                            cmdObserv.Parameters.AddWithValue("?", resto)
+                            cmdObserv.ExecuteNonQuery()
                         End If
 
                     End If
@@ -383,7 +388,7 @@ Partial Public Class Imprimir
             str = "Empleado:" & Rs("empleado")
             impresion.EscribirLinea(str)
             impresion.Bold = True
-            str = "Mesa:" & Rs("mesa") & " -> " & nomSalon
+            str = "Mesa:" & obtenerNomMesa(Rs("mesa")) & " -> " & nomSalon
             impresion.EscribirLinea(str)
             impresion.Bold = False
             impresion.EscribirLinea("")

@@ -48,6 +48,7 @@ Partial Public Class Imprimir
         numDecimales = numDecimales_parametro
         PrecioUnit = MostrarPUnitarioTicket()
         disTicketOnOff = ObtenerDisTicketOnOff()
+        paisEmp = ObtenerPais()
 
         If DatosImpresionVacio() Then
             CrearDiseñoTicketPredefinido()
