@@ -80,7 +80,7 @@ Public Class ConexionAndroidTests
         Assert.That(Guardado("RutaGD"), [Is].EqualTo("/tmp/vieja"))
     End Sub
 
-    ' --- 3. Abrir las paginas de descarga (frmPrincipal, Google Play y Google Drive)
+    ' --- 3. Abrir las paginas de descarga (frmPrincipal, Google Play y Google Drive, y Drive en Google Play)
 
     <Test>
     Public Sub PaginasDeDescarga_SeEntreganAlAbridorDelSistema()
@@ -90,12 +90,13 @@ Public Class ConexionAndroidTests
         EnPantalla(Of frmPrincipal)(AddressOf Opciones.lblAltacomandas.PerformClick, Sub(f)
                                                                                       f.Button1.PerformClick()
                                                                                       f.Button3.PerformClick()
+                                                                                      f.Button4.PerformClick()
                                                                                   End Sub)
         Dim limite As Date = Date.Now.AddSeconds(10)
-        While (Not File.Exists(registro) OrElse File.ReadAllLines(registro).Length < 2) And Date.Now < limite
+        While (Not File.Exists(registro) OrElse File.ReadAllLines(registro).Length < 3) And Date.Now < limite
             Threading.Thread.Sleep(100)
         End While
-        Assert.That(File.ReadAllLines(registro), [Is].EquivalentTo({"https://play.google.com/store/apps/details?id=com.tpv123.hosteleria", "https://www.google.com/drive/download/"}))
+        Assert.That(File.ReadAllLines(registro), [Is].EquivalentTo({"https://play.google.com/store/apps/details?id=com.tpv123.hosteleria", "https://www.google.com/drive/download/", "https://play.google.com/store/apps/details?id=com.google.android.apps.docs"}))
     End Sub
 
     ' --- 4. Enviar los datos del PC a los moviles (menu, Enviar datos)
@@ -133,7 +134,7 @@ Public Class ConexionAndroidTests
             "insert into productos values(7,'Caña',1.5,'','',0,3,10,2)",
             "insert into cabeceraPedido (numero, estado, total, empleado, codEmp, salon, mesa, fecha, hora, terminal) values (20, 0, 3, 'Ana',1,1,4,'15/12/2026','13:00','TER010')",
             "update mesas set ocupada=1 where codigo=4",
-            "insert into  DetallePedido (codigo ,numpedido, mesa, salon, empleado, nombre, precio, cantidad, estado, precioUnit, impuesto, tipoimpuesto) values (7,20 , '4', '1', 'Luis M.','Caña', 3, '2', 0,1.5,0.27,10)",
+            "insert into  DetallePedido (codigo ,numpedido, mesa, salon, empleado, nombre, precio, cantidad, estado, precioUnit, impuesto, tipoimpuesto) values (7,20 , '4', '1', 'Ana','Caña', 3, '2', 0,1.5,0.27,10)",
             "insert into RelacionesFijas (indice, datoa) values ('nomprograma','HOSTELERIA')", ""})
         Assert.That(Directory.GetFiles(Drive).Select(AddressOf Path.GetFileName), [Is].EquivalentTo({"migracion1", "migracion2"}))
         For i = 1 To 2

@@ -357,7 +357,7 @@ Public Class FrmOpciones
                     If tipoimpuesto.Contains(",") Then tipoimpuesto = tipoimpuesto.Replace(",", ".")
 
                     Dim consuktaDetalle As String = "insert into  DetallePedido (codigo ,numpedido, mesa, salon, empleado, nombre, precio, cantidad, estado, precioUnit, impuesto, tipoimpuesto) values " &
-                                                         "(" & dr2.Item("codigo") & "," & dr.Item("numero") & " , '" & dr.Item("mesa") & "', '" & dr.Item("zona_venta") & "', " & "'Luis M." & "','" & producto & "', " & preciou & ", '" & dr2.Item("unidades") & "', " & 0 & "," & precioUnit & "," & impuesto & "," & tipoimpuesto & ")|"
+                                                         "(" & dr2.Item("codigo") & "," & dr.Item("numero") & " , '" & dr.Item("mesa") & "', '" & dr.Item("zona_venta") & "', " & "'" & dr.Item("camarero") & "','" & producto & "', " & preciou & ", '" & dr2.Item("unidades") & "', " & 0 & "," & precioUnit & "," & impuesto & "," & tipoimpuesto & ")|"
 
                     CadenaAEnviar += consuktaDetalle
                 End While

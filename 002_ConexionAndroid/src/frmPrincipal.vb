@@ -644,6 +644,12 @@ Public Class frmPrincipal
         System.Diagnostics.Process.Start(URL)
     End Sub
 
+    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
+        'Esto es para abrir el programa:
+        Dim URL As String = "https://play.google.com/store/apps/details?id=com.google.android.apps.docs"
+        System.Diagnostics.Process.Start(URL)
+    End Sub
+
     Private Sub Timer1_Tick(sender As Object, e As EventArgs)
 
         If txtRutaGD.Text.Length > 0 Then
