@@ -175,15 +175,16 @@ Public Class ClasesCompartidasTests
     End Sub
 
     <TestCase("001"), TestCase("002")>
-    Public Sub RedimensionarNet_ReducirResolucion_LlevaElFormularioDeSuMinimoALaPantallaYDeVuelta(ByVal programa As String)
+    Public Sub RedimensionarNet_ReducirResolucion_LlevaElFormularioDeSuMinimoALaPantallaYAhiLoDeja(ByVal programa As String)
         Using f As New Form With {.Size = New Size(400, 300), .MinimumSize = New Size(400, 300)}, boton As New Button With {.Bounds = New Rectangle(100, 100, 100, 50)}
             f.Controls.Add(boton)
             Redimensionar(programa).ReducirResolucion(f)
             Dim pantalla = Screen.PrimaryScreen.WorkingArea
             Assert.That(boton.Width, [Is].EqualTo(CInt(100 * pantalla.Width / 400)))
             Assert.That(Valor("hosteleria.mdb", "select aumento_x || 'x' || aumento_y from Opciones_terminal"), [Is].EqualTo(f.Width & "x" & f.Height))
+            ' Fuera de su minimo conserva su tamano.
             Redimensionar(programa).ReducirResolucion(f)
-            Assert.That(boton.Width, [Is].EqualTo(100))
+            Assert.That(boton.Width, [Is].EqualTo(CInt(100 * pantalla.Width / 400)))
         End Using
     End Sub
 

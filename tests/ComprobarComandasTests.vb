@@ -78,6 +78,29 @@ Public Class ComprobarComandasTests
         Assert.That(Mensajes, [Is].Empty)
     End Sub
 
+    ''' <summary>Lo que si se grabo se incorpora, y la comanda queda como error_ en vez de borrarse.</summary>
+    <Test>
+    Public Sub Tic_GuardaComoErrorLaComandaConUnaSentenciaQueNoSeGraba()
+        Comanda("comanda5.txt", Cabecera(5, "31"), Linea(5, 101, "Cerveza", 2, "2.5"), Linea(5, 202, "Ensalada de l'huerta", 2, "8"))
+        Tic()
+        Assert.That(Dato("select group_concat(Codigo) from Detalle_Factura_Temp"), [Is].EqualTo("101"))
+        Assert.That(Directory.GetFiles(Drive).Select(Function(f) Path.GetFileName(f)), [Is].EqualTo({"error_comanda5.txt"}))
+    End Sub
+
+    ''' <summary>Un fichero que el movil aun tiene abierto no se borra: se incorpora en la siguiente vuelta.</summary>
+    <Test>
+    Public Sub Tic_DejaParaLaSiguienteVueltaLaComandaQueNoPuedeLeer()
+        Comanda("comanda1.txt", Cabecera(5, "31"), Linea(5, 101, "Cerveza", 2, "2.5"))
+        Using bloqueo As New FileStream(Path.Combine(Drive, "comanda1.txt"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            Tic()
+        End Using
+        Assert.That(Mensajes, Has.Some.StartsWith("No se pudo ejecutar"))
+        Assert.That(Directory.GetFiles(Drive).Select(Function(f) Path.GetFileName(f)), [Is].EqualTo({"comanda1.txt"}))
+        Tic()
+        Assert.That(Dato("select count(*) from Cabecera_Factura_Temp"), [Is].EqualTo("1"))
+        Assert.That(Directory.GetFiles(Drive), [Is].Empty)
+    End Sub
+
     <Test>
     Public Sub Tic_ImprimeEnBarraYCocinaDeEsteTerminalLasUnidadesSinServir()
         VentaAbierta()

@@ -92,6 +92,8 @@ Public Class ImprimirTests
             "insert into Agenda values (12, '20/12/2026', '10:30', 5, 3, 2);" &
             "insert into intervalo values ('Rogamos puntualidad');")
         Dim im = NuevoImprimir()
+        ' Una linea de la tienda (0 a 4) vacia en la base de datos no impide ningun resguardo.
+        Ejecutar("hosteleria.mdb", "update DatosImpresion set Contenido = null where NumLinea = 2")
         Assert.That(Imprime("Mostrador", Sub() im.ImprimirTicketCobroDeuda("Mostrador", 40, 8, "50", "30", "10", "10", "", "")),
                     Does.Contain("1 Pantalon").And.Match("Total: +20,00").And.Contain("Pagado hoy:10").And.Contain("pendiente por pagar:10"))
         Assert.That(Imprime("Mostrador", Sub() im.ImprimirTicketRegalo("Mostrador", 40, 8, New List(Of String) From {"1 Pantalon"}, "", "", False)),
@@ -120,6 +122,10 @@ Public Class ImprimirTests
 
         Assert.That(Imprime("Almacen", Sub() im.ReimpresionEnvioCocina(40, 20, 2, "Almacen", 1, 2, "Cocina", "Salon")),
                     Does.Contain("Reimpresion").And.Contain("Envio-1- Cocina").And.Contain("Empleado:Ana").And.Contain("Mesa:14 -> Salon").And.Contain("2 Cafe").And.Not.Contain("Tostada"))
+        ' La reimpresion del envio dibujado lleva todas las unidades de la zona y no anota otro envio.
+        Assert.That(Imprime("Almacen", Sub() im.imprimirEnvioCocina(40, 20, 2, "Almacen", 2, "Cocina", 4, "4", "Salon", "Ana", True, 1)),
+                    Does.Contain("Reimpresion").And.Contain("Envio-1- Cocina").And.Contain("2 Cafe").And.Contain("1 Tostada"))
+        Assert.That(Valor("hosteleria.mdb", "select count(*) from cabecera_envios_cocina"), [Is].EqualTo(2))
     End Sub
 
     ''' <summary>
@@ -178,10 +184,19 @@ Public Class ImprimirTests
 
     <Test>
     Public Sub DisenoPredefinido_NoSustituyeElQueYaHay()
-        Ejecutar("hosteleria.mdb", "insert into DatosImpresion (NumLinea, Contenido) values (0, 'Tienda Propia'), (5, 'Abono <Nro Venta>')")
+        Ejecutar("hosteleria.mdb", "insert into DatosImpresion (NumLinea, Contenido) values (0, 'Tienda Propia'), (5, '<Nro Venta> <Fecha>')")
         Dim im = NuevoImprimir()
         Assert.That(Imprime("Mostrador", Sub() im.ImprimirAbono("Mostrador", 40, 7, "", "", "", "", True)),
                     Does.Contain("Tienda Propia").And.Not.Contain("Bar Pepe"))
+        ' Una linea que empieza por la etiqueta del numero lleva delante el nombre del albaran.
+        Assert.That(Imprime("Mostrador", Sub() im.ImprimirAlbaran("Mostrador", 40, 9, "", "")), Does.Contain("Albaran:9"))
+    End Sub
+
+    <Test>
+    Public Sub DisenoNuevo_EmpleadoSinApellidosSeNombra()
+        DisenoNuevo()
+        Ejecutar("hosteleria.mdb", "update Empleados set Apellidos = null")
+        Assert.That(Imprime("Oficina", Sub() NuevoImprimir().ImprimirTicket("Oficina", 40, 8, "", "", "", "")), Does.Contain("Empleado: Ana").And.Match("TOTAL +20,00"))
     End Sub
 
     ''' <summary>Al final del diseno de texto va el codigo de barras (si ImprimirCodBarrasFinalTicket es SI) o el corte.</summary>
@@ -236,6 +251,7 @@ Public Class ImprimirTests
     <TestCase("20001.05", "", "veinte mil uno con cinco ")>
     <TestCase("1100000", "", "un millón cien mil ")>
     <TestCase("2000500", "", "dos millones quinientos ")>
+    <TestCase("-100", "", "menos cien ")>
     Public Sub EnLetras_DiceElImporteEnPalabras(ByVal numero As String, ByVal moneda As String, ByVal palabras As String)
         Assert.That(NuevoImprimir().EnLetras(numero, moneda), [Is].EqualTo(palabras))
     End Sub

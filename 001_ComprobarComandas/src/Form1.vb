@@ -135,6 +135,7 @@ Public Class Form1
 
             Catch ex As Exception
                 MsgBox("No se pudo ejecutar la operación")
+                resultado = Nothing
             Finally
                 If Not sr Is Nothing Then
                     sr.Close()
@@ -181,13 +182,16 @@ Public Class Form1
             For Each Item As String In dir_info
 
                 Dim textoFichero As String = LeerFicheroDesdeLinea(Item)
+                ' Un fichero que no se pudo leer (el movil aun lo escribe) se deja para la siguiente vuelta.
+                If textoFichero Is Nothing Then Continue For
+                Dim conError As Boolean = False
 
                 If textoFichero.Length > 1 Then
 
                     Dim brokenBody() As String = textoFichero.Split("|"c)
 
                     For Each consultaGrabacion As String In brokenBody
-                        bd.GrabacionBD(consultaGrabacion)
+                        If bd.GrabacionBD(consultaGrabacion) < 0 Then conError = True
                     Next
 
 
@@ -199,7 +203,12 @@ Public Class Form1
 
                 End If
 
-                My.Computer.FileSystem.DeleteFile(Item)
+                ' Una comanda con alguna sentencia que no se pudo grabar se guarda como error_comanda...
+                If conError Then
+                    My.Computer.FileSystem.RenameFile(Item, "error_" & Path.GetFileName(Item))
+                Else
+                    My.Computer.FileSystem.DeleteFile(Item)
+                End If
 
             Next
 
@@ -308,6 +317,7 @@ Public Class Form1
                 nommesa = nommesa & Datos("numMesa")
             End If
         End If
+        Datos.Close()
         Return nommesa
     End Function
 
@@ -319,6 +329,7 @@ Public Class Form1
                 nomsalon = Datos("nombre")
             End If
         End If
+        Datos.Close()
         Return nomsalon
     End Function
 
@@ -383,8 +394,9 @@ Public Class Form1
         Dim consulta As String = "select zona from productos where codigo = " & cod
         Dim Datos As OleDbDataReader = bd.ConsultaBD(consulta)
         If Datos.Read Then
-            Return IIf(IsDBNull(Datos("zona")), 4, Datos("zona"))
+            obtenerZonaXcodigo = IIf(IsDBNull(Datos("zona")), 4, Datos("zona"))
         End If
+        Datos.Close()
     End Function
 
     Function calcularTotal(numero As String) As Double
@@ -479,6 +491,7 @@ Public Class Form1
         If Datos.Read Then
             num = Datos.Item("numero")
         End If
+        Datos.Close()
         Return num
     End Function
 
@@ -496,6 +509,7 @@ Public Class Form1
         If Datos.Read Then
             If IsDBNull(Datos("num_factura")) Then
                 numero = 1
+                bd.GrabacionBD("update valores_fijos set num_factura=1")
             Else
                 numero = Datos("num_factura") + 1
                 upVenta = "update valores_fijos set num_factura=" & numero

@@ -60,12 +60,13 @@ Partial Public Class Imprimir
             Dim conCliente As Boolean = False
             If numVenta > 0 Then
                 ' The right joins keep the sale row even when its employee or customer code has no
-                ' match. The joined names then come back as DBNull.
+                ' match. The joined customer fields then come back as DBNull; the employee
+                ' name is joined with &, so a missing surname or employee leaves it blank.
                 Dim consVenta As String = "SELECT " & tabla & ".Numero, " & _
                        "       " & tabla & ".Fecha, " & _
                        "       " & tabla & ".Cliente, " & _
                        "       " & tabla & ".Empleado, " & _
-                       "       Empleados.Nombre + ' ' + Empleados.Apellidos as nomEmpleado, " & _
+                       "       Empleados.Nombre & ' ' & Empleados.Apellidos as nomEmpleado, " & _
                        "       Clientes.Nombre as nomCliente, " & _
                        "       Clientes.CIF, " & _
                        "       Clientes.Direccion_Fact, " & _
@@ -79,7 +80,7 @@ Partial Public Class Imprimir
                     fecha = Format(IIf(IsDBNull(rsVenta.Item("fecha")), "", rsVenta.Item("fecha")), "dd/MM/yy")
                     ' An employee code of zero or less prints "Director" instead of a looked-up
                     ' name.
-                    VendedorNombre = IIf(rsVenta.Item("empleado") > 0, rsVenta.Item("nomEmpleado"), "Director")
+                    VendedorNombre = IIf(rsVenta.Item("empleado") > 0, IIf(IsDBNull(rsVenta.Item("nomEmpleado")), "", rsVenta.Item("nomEmpleado")), "Director")
                     If rsVenta.Item("cliente") > 0 Then
                         conCliente = True
                         ClienteNombre = IIf(IsDBNull(rsVenta.Item("nomCliente")), "Generico", rsVenta.Item("nomCliente"))
@@ -89,6 +90,7 @@ Partial Public Class Imprimir
                         ClienteLocalidad = IIf(IsDBNull(rsVenta.Item("Poblacion_Fact")), "", rsVenta.Item("Poblacion_Fact"))
                     End If
                 End If
+                rsVenta.Close()
             End If
             Dim nomTicket As String = IIf(IsDBNull(rsPase.Item("nomTicket")), "", rsPase.Item("nomTicket"))
             ' The table name is compared in lower case. Any table other than these three keeps the
@@ -98,7 +100,7 @@ Partial Public Class Imprimir
             ElseIf LCase(tabla) = "cabecera_abono" Then
                 nomTicket = "Abono:"
             ElseIf LCase(tabla) = "cabecera_boleta" Then
-                nomTicket = "Abono:"
+                nomTicket = "Boleta:"
             End If
             ' The number is appended directly after the label, e.g. "Albaran:" and 15 give
             ' "Albaran:15".
@@ -122,8 +124,8 @@ Partial Public Class Imprimir
                 If linea.Length > numCaracteres Then linea = linea.Substring(0, numCaracteres)
                 CrearCabeceraTicketOnOff &= AddTextoOnOff(linea, numCaracteres, False)
             End If
-            rsPase.Close()
         End If
+        rsPase.Close()
 
     End Function
 #End Region

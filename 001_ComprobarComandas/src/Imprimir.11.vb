@@ -81,8 +81,8 @@ Partial Public Class Imprimir
             ' The column headings go through the same LineaDetalles as the items, so labels line
             ' up with the item columns.
             puntoInicio = puntoInicio & LineaDetalles(varianLineasPdto, numCaracteres, rDatosCabecera("unidades"), " " & rDatosCabecera("descripcion"), rDatosCabecera("PUnitario"), rDatosCabecera("total"), Me.PrecioUnit) & vbCrLf
-            rDatosCabecera.Close()
         End If
+        rDatosCabecera.Close()
         puntoInicio = puntoInicio & CrearGuiones(numCaracteres) & vbCrLf
 
         ' si se indica num de factura, buscar los datos en la BD
@@ -111,6 +111,7 @@ Partial Public Class Imprimir
                 End If
                 puntoInicio = puntoInicio & LineaDetalles(varianLineasPdto, numCaracteres, rDetalle("cantidad"), nombre, FormatNumber(precioUnitario, numDecimales, , , ), FormatNumber(precio, numDecimales, , , ), PrecioUnit) & vbCrLf
             End While
+            rDetalle.Close()
             'obtener suma total y descuentos de la cabecera
             Dim rCabecera As OleDb.OleDbDataReader = bd.ConsultaBD("select * from " & tablaCabecera & " where numero = " & numVenta)
             If rCabecera.Read() Then
@@ -123,7 +124,7 @@ Partial Public Class Imprimir
                     ' Credit notes take total plus tax as the subtotal and print the total with
                     ' its sign flipped.
                     totalSinIva = FormatNumber(rCabecera("total") + rCabecera("impuesto"), numDecimales, , , )
-                    SumaTotalFactura = -SumaTotalFactura
+                    SumaTotalFactura = FormatNumber(-rCabecera("total"), numDecimales, , , )
                 End If
 
                 impuestos = FormatNumber(rCabecera("impuesto"), numDecimales, , , )
@@ -133,6 +134,7 @@ Partial Public Class Imprimir
                     descuento = FormatNumber(rCabecera("descuento"), numDecimales, , , )
                 End If
             End If
+            rCabecera.Close()
 
         Else
             Dim nombre As String = "Xxxxxxx Yxxxxxxxxxxxxxxxxxxx Xxxxxxxxxxxxx Xxxxxxxxxxxxxxxxxxx"
@@ -221,6 +223,7 @@ Partial Public Class Imprimir
                         txtImpuesto = txtImpuesto & LineaDesglose(numCaracteres, rImpuestos("tipoimpuesto") & "%", FormatNumber(valBase, numDecimales, , , ), FormatNumber(valImpuesto, numDecimales, , , )) & vbCrLf
                     End If
                 End While
+                rImpuestos.Close()
             End If
             puntoInicio = puntoInicio & txtImpuesto
             puntoInicio = puntoInicio & CrearGuiones(numCaracteres) & vbCrLf

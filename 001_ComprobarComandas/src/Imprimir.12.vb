@@ -40,6 +40,9 @@ Partial Public Class Imprimir
             End If
             f = f + 1
         Loop
+        ' The minus sign is no digit position: it is taken off here and said as "menos" below.
+        Dim negativo As Boolean = Left$(parteentera, 1) = "-"
+        If negativo Then parteentera = Mid$(parteentera, 2)
 
         ' A single decimal digit stands for tenths, so "5" becomes "50" and is read as "cincuenta"
         ' rather than "cinco".
@@ -310,14 +313,14 @@ Partial Public Class Imprimir
             Next n
             If decimales <> "" Then
                 'Si los tiene...
-                If Mid$(parteentera, 1, 1) = "-" Then
+                If negativo Then
                     literal = "menos " + literal + "con " + decimales
                 Else
                     literal = literal + "con " + decimales
                 End If
             Else
                 'Si no los tiene...
-                If Mid$(parteentera, 1, 1) = "-" Then
+                If negativo Then
                     literal = "menos " + literal
                 Else
                 End If
@@ -399,6 +402,7 @@ Partial Public Class Imprimir
         If ReadR.Read Then
             ObtenerCodBarras = IIf(IsDBNull(ReadR("codigoBarras")), "", ReadR("codigoBarras"))
         End If
+        ReadR.Close()
     End Function
 #End Region
 

@@ -145,7 +145,7 @@ Partial Public Class Imprimir
                        & "       " & tablaPD & ".Cliente, " _
                        & "       " & tablaPD & ".codigo_camarero as empleado, " _
                        & "       " & tablaPD & ".zona_venta, " _
-                       & "       Empleados.Nombre + ' ' + Empleados.Apellidos as nomEmpleado, " _
+                       & "       Empleados.Nombre & ' ' & Empleados.Apellidos as nomEmpleado, " _
                        & "       Clientes.Nombre as nomCliente, " _
                        & "       Clientes.CIF, " _
                        & "       Clientes.Direccion, " _
@@ -178,8 +178,9 @@ Partial Public Class Imprimir
                     End If
 
                     ' An employee code of zero or less prints "Director" instead of a name.
-                    vendedor = IIf(cursor("empleado") > 0, cursor("nomEmpleado"), "Director")
+                    vendedor = IIf(cursor("empleado") > 0, IIf(IsDBNull(cursor("nomEmpleado")), "", cursor("nomEmpleado")), "Director")
                 End If
+                cursor.Close()
             End If
 
             Dim nomTicket As String = IIf(IsDBNull(reader("nomTicket")), "", reader("nomTicket"))
@@ -215,8 +216,8 @@ Partial Public Class Imprimir
             End If
 
             lineaEnHoja = lineaEnHoja + incEnter
-            reader.Close()
         End If
+        reader.Close()
 
         ' LOS SIGUIENTES DATOS CORRESPONDEN A LAS FACTURAS DE VENTA, A LAS DE ABONO HABRÁ QUE RECUPERAR EL DETALLE DE "detalle_abono" 
         ' Y LA CABECERA DE "cabecera_abono" E IR SACANDO CADA DATO
@@ -305,8 +306,8 @@ Partial Public Class Imprimir
 
             e.Graphics.DrawString(linea, prFontCuerpoBold, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
 
-            readerP.Close()
         End If
+        readerP.Close()
 
         Dim total As String = "88.888,88"
         Dim impuesto As String = "888,88"
@@ -343,6 +344,7 @@ Partial Public Class Imprimir
                 lineaEnHoja = lineaEnHoja + incEnter
                 e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
             End While
+            reader.Close()
 
             ' coger los datos de la tabla cabecera factura
             Dim readerCab As OleDb.OleDbDataReader = bd.ConsultaBD("select * from " & cabecera & " where numero = " & NumVentaPD)
@@ -381,6 +383,7 @@ Partial Public Class Imprimir
                     total = FormatNumber(readerCab("total") + readerCab("descuento") - readerCab("recargo"), numDecimales)
                 End If
             End If
+            readerCab.Close()
         Else
             Dim producto As String = "Xxxxxxx Yxxxxxxxxxxxxxxxxxxx Xxxxxxxxxxxxx Xxxxxxxxxxxxxxxxxxx"
             If ponerCodBarrasDelante Then
@@ -561,6 +564,7 @@ Partial Public Class Imprimir
                         e.Graphics.DrawString(linea2, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
                     End If
                 End While
+                reader2.Close()
             End If
 
             linea = CrearGuiones(numCaracteresPD)

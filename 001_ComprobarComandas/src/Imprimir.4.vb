@@ -131,7 +131,7 @@ Partial Public Class Imprimir
                                         tabla & ".Fecha,        " &
                                         tabla & ".Cliente,        " &
                                         tabla & ".codigo_camarero as empleado,        " &
-                                        "Empleados.Nombre + ' ' + Empleados.Apellidos as nomEmpleado,        " &
+                                        "Empleados.Nombre & ' ' & Empleados.Apellidos as nomEmpleado,        " &
                                         "Clientes.Nombre as nomCliente,        " &
                                         "Clientes.CIF,        " &
                                         "Clientes.Direccion,        " &
@@ -162,8 +162,9 @@ Partial Public Class Imprimir
                     '
                     ' Empleado (Nombre)
                     '
-                    direccion = IIf(rs4.Item("empleado") > 0, rs4.Item("nomEmpleado"), "Director")
+                    direccion = IIf(rs4.Item("empleado") > 0, IIf(IsDBNull(rs4.Item("nomEmpleado")), "", rs4.Item("nomEmpleado")), "Director")
                 End If
+                rs4.Close()
                 ' nomTicket from confticket is the default label. The table names below, compared
                 ' in lower case, replace it.
                 Dim numdoc As String = IIf(IsDBNull(rs.Item("nomTicket")), "", rs.Item("nomTicket"))
@@ -176,7 +177,7 @@ Partial Public Class Imprimir
                     numdoc = "Abono:"
                 ElseIf LCase(tabla) = "cabecera_boleta" Then
                     'reasignamos l nombre del documento a imprimirse
-                    numdoc = "Abono:"
+                    numdoc = "Boleta:"
                 ElseIf LCase(tabla) = "cabecera_factura_temp" Then
                     'reasignamos l nombre del documento a imprimirse
                     numdoc = "Preticket:"
@@ -204,8 +205,8 @@ Partial Public Class Imprimir
             'Dejamos una línea en blanco y presentamos los siguientes datos alineados
             'a la izquierda
             impre.FeedPaper(1)
-            rs.Close()
         End If
+        rs.Close()
         '
         ' Ahora vamos a colocar el detalle que lo obtenemos del select que nos 
         ' dice que tipo de documento es, cabecera_factura, cabecera_albaran, etc.
@@ -290,8 +291,8 @@ Partial Public Class Imprimir
             impre.Bold = False
             impre.EscribirLinea("")
             impre.DrawLine()
-            rs5.Close()
         End If
+        rs5.Close()
         ' These placeholders remain when numVenta is -1 or the header row is not found.
         Dim strTotal As String = "88.888,88"
         Dim strImpuesto As String = "888,88"
@@ -334,6 +335,7 @@ Partial Public Class Imprimir
                 impre.EscribirLetras(texto)
                 impre.EscribirLinea("")
             End While
+            rs.Close()
             Dim rsFactura As OleDb.OleDbDataReader = bd.ConsultaBD("select * from " & cabecera & " where numero = " & numVenta)
             '
             'Líneas totales .......
@@ -345,7 +347,7 @@ Partial Public Class Imprimir
                 strTotal = FormatNumber(rsFactura.Item("total") - rsFactura.Item("impuesto"), numdecimales).ToString
                 If LCase(cabecera) = "cabecera_abono" Then
                     strTotal = FormatNumber(rsFactura.Item("total") + rsFactura.Item("impuesto"), numdecimales).ToString
-                    strTotalFinal = -strTotalFinal
+                    strTotalFinal = FormatNumber(-rsFactura.Item("total"), numdecimales).ToString
                 End If
                 strImpuesto = FormatNumber(rsFactura.Item("impuesto"), numdecimales).ToString
                 ' The discount line appears only when the stored discount is not zero.
@@ -353,6 +355,7 @@ Partial Public Class Imprimir
                     strDescuento = FormatNumber(rsFactura.Item("descuento"), numdecimales).ToString
                 End If
             End If
+            rsFactura.Close()
         Else
             Dim Descripcion As String = "Xxxxxxx Yxxxxxxxxxxxxxxxxxxx Xxxxxxxxxxxxx Xxxxxxxxxxxxxxxxxxx"
             If blnImprimirLasVentas Then
@@ -466,6 +469,7 @@ Partial Public Class Imprimir
                         impre.DetalleImpuestos(rs8.Item("tipoimpuesto") & "%", FormatNumber(total, numdecimales).ToString, FormatNumber(impuesto, numdecimales).ToString)
                     End If
                 End While
+                rs8.Close()
             End If
             impre.DrawLine()
         End If

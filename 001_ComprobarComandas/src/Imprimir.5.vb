@@ -42,10 +42,11 @@ Partial Public Class Imprimir
         Dim dr As OleDb.OleDbDataReader = bd.ConsultaBD(consulta)
         If dr.Read = True Then
             ' Only the exact value "SI" enables the barcode. A missing row means no barcode.
-            Return IIf(dr("datoa") = "SI", True, False)
+            ImpCodBarras = IIf(dr("datoa") = "SI", True, False)
         Else
-            Return False
+            ImpCodBarras = False
         End If
+        dr.Close()
     End Function
 
     Private Function TextoCentro(ByVal texto As String, ByVal numCaracteres As Integer) As String
@@ -106,7 +107,7 @@ Partial Public Class Imprimir
 
         If albaran And InStr(cadena, "<Nro Venta>") <> 0 Then
             Dim Elimina As String = Mid(cadena, 1, cadena.IndexOf("<Nro Venta"))
-            cadena = cadena.Replace(Elimina, "Albaran: ")
+            cadena = "Albaran: " & Mid(cadena, Elimina.Length + 1)
         End If
 
         If Boleta And InStr(cadena, "<Nro Venta>") <> 0 Then
@@ -246,6 +247,7 @@ Partial Public Class Imprimir
                 formapago = obtenerFormaPago(numVenta)
 
             End If
+            dr.Close()
         End If
         Dim cadenaDev As String = ""
 
@@ -309,6 +311,7 @@ Partial Public Class Imprimir
                 nombre = dr("nombre") & " " & apellidos
 
             End If
+            dr.Close()
 
         End If
         Return nombre
@@ -321,6 +324,7 @@ Partial Public Class Imprimir
             ' Falls back to "CIF" when there is no options row or the value is null.
             idfiscal = IIf(IsDBNull(dr("idfiscal")) = True, "CIF", dr("idfiscal"))
         End If
+        dr.Close()
         Return idfiscal
 
     End Function
@@ -377,6 +381,7 @@ Partial Public Class Imprimir
             ' Only the exact value "NO" hides the unit price. A missing row shows it.
             resultado = IIf(dr("datoa") = "NO", False, True)
         End If
+        dr.Close()
         Return resultado
 
 

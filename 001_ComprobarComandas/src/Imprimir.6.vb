@@ -10,6 +10,7 @@ Partial Public Class Imprimir
     ''' preparation zone is codZonaPD. While drawing, it also writes to the database: it adds a send
     ''' header, marks units as served, records each printed line and takes its part out of the
     ''' observations. Running it again for the same sale and zone therefore finds nothing new to print.
+    ''' A reprint (EsReimpresionPD) prints every unit of the zone and writes no send.
     ''' </summary>
     Private Sub pd_ImprimirCocinaPD(ByVal sender As Object, ByVal e As PrintPageEventArgs)
 
@@ -172,8 +173,8 @@ Partial Public Class Imprimir
                     lineaY = lineaY + sumaLinea
 
                     e.Graphics.DrawString(str, fontDetNegrita, Brushes.Black, lineaX, lineaY)
-                    RsConf.Close()
                 End If
+                RsConf.Close()
 
                 'Añadimos  a la tabla de envios a cocina una linea para controlar el estado
                 Dim campos As String = ""
@@ -190,8 +191,8 @@ Partial Public Class Imprimir
                 campos = campos & "indice=" & obtenerIndiceEnvioCocina(CLng(NumVentaPD)) & "|"
 
                 ' The header row is written before any detail row, and both are keyed by the same
-                ' send id imp.
-                bd.Insert_BD_Local("cabecera_envios_cocina", campos, "", False, "")
+                ' send id imp. A reprint keeps the send it reprints.
+                If EsReimpresionPD = False Then bd.Insert_BD_Local("cabecera_envios_cocina", campos, "", False, "")
 
                 Dim envio As Integer
 
@@ -221,16 +222,19 @@ Partial Public Class Imprimir
                     While Rs1.Read = True
                         ' Only units not yet sent are printed. For example, 5 ordered with 3
                         ' already served prints 2. The check is <> 0, so a negative difference
-                        ' (units removed after sending) is also printed and recorded.
-                        totalimprimir = Rs1("cantidad") - Rs1("servido")
+                        ' (units removed after sending) is also printed and recorded. A reprint
+                        ' prints every unit and records nothing.
+                        totalimprimir = Rs1("cantidad") - IIf(EsReimpresionPD, 0, Rs1("servido"))
                         desProd = Rs1("descripcion")
                         If totalimprimir <> 0 And desProd.Length > 0 Then
-                            ' servido is set to the full quantity, so the next send for this sale
-                            ' prints only units added after this one.
-                            bd.GrabacionBD("update detalle_factura_temp set servido=" & Rs1("cantidad") & " where num_factura = " & NumVentaPD & " and codigo='" & Rs1("codigo").ToString().Replace("'", "''") & "'")
-                            ' The zone is stored by name, not code. ReimpresionEnvioCocina reads
-                            ' these lines back by filtering on that name.
-                            bd.GrabacionBD("insert into detalle_envios_cocina (idenvio, numPedido, producto, zonaimpresion, cantidad) values (" & imp & "," & NumVentaPD & ",'" & desProd.Replace("'", "''") & "','" & Replace(nomZonaPD, "'", "''") & "'," & totalimprimir & ")")
+                            If EsReimpresionPD = False Then
+                                ' servido is set to the full quantity, so the next send for this sale
+                                ' prints only units added after this one.
+                                bd.GrabacionBD("update detalle_factura_temp set servido=" & Rs1("cantidad") & " where num_factura = " & NumVentaPD & " and codigo='" & Rs1("codigo").ToString().Replace("'", "''") & "'")
+                                ' The zone is stored by name, not code. ReimpresionEnvioCocina reads
+                                ' these lines back by filtering on that name.
+                                bd.GrabacionBD("insert into detalle_envios_cocina (idenvio, numPedido, producto, zonaimpresion, cantidad) values (" & imp & "," & NumVentaPD & ",'" & desProd.Replace("'", "''") & "','" & Replace(nomZonaPD, "'", "''") & "'," & totalimprimir & ")")
+                            End If
                             str = LineaDetallesEnvioAcocina(abonoDetalle, numCaracteresPD, totalimprimir, " " & desProd)
                             lineaY = lineaY + sumaLinea
                             e.Graphics.DrawString(str, fontDetNegrita, Brushes.Black, lineaX, lineaY)
@@ -311,6 +315,10 @@ Partial Public Class Imprimir
                 For i As Integer = 1 To envio
                     str = str & vbCrLf
                 Next
+                fontTit.Dispose()
+                fontDet.Dispose()
+                fontTitNegrita.Dispose()
+                fontDetNegrita.Dispose()
 
             End If
         End If
@@ -761,6 +769,8 @@ Partial Public Class Imprimir
         ' The asterisks are the Code 39 start and stop characters that scanners need around the
         ' data.
         e.Graphics.DrawString("*" & codigoBarras & "*", f, Brushes.Black, centro, 0, stringFormat)
+        f.Dispose()
+        pfc.Dispose()
 
     End Sub
 

@@ -372,7 +372,7 @@ Partial Public Class Imprimir
         lector = bd.ConsultaBD("Select * from datosimpresion where numlinea < 5 order by numlinea asc")
 
         While lector.Read
-            linea = TextoCentro(lector.Item("contenido"), numCaracteres)
+            linea = TextoCentro(IIf(IsDBNull(lector.Item("contenido")), "", lector.Item("contenido")), numCaracteres)
             If Trim(linea).Length > 0 Then
                 ticket = ticket & linea & vbNewLine
             End If
@@ -441,7 +441,7 @@ Partial Public Class Imprimir
         lector = bd.ConsultaBD("Select * from datosimpresion where numlinea < 5 order by numlinea asc")
 
         While lector.Read
-            linea = TextoCentro(lector.Item("contenido"), numCaracteres)
+            linea = TextoCentro(IIf(IsDBNull(lector.Item("contenido")), "", lector.Item("contenido")), numCaracteres)
             If Trim(linea).Length > 0 Then
                 ticket = ticket & linea & vbNewLine
             End If
@@ -518,7 +518,7 @@ Partial Public Class Imprimir
         lector = bd.ConsultaBD("Select * from datosimpresion where numlinea < 5 order by numlinea asc")
 
         While lector.Read
-            linea = TextoCentro(lector.Item("contenido"), numCaracteres)
+            linea = TextoCentro(IIf(IsDBNull(lector.Item("contenido")), "", lector.Item("contenido")), numCaracteres)
             If Trim(linea).Length > 0 Then
                 ticket = ticket & linea & vbNewLine
             End If

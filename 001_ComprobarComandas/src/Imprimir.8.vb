@@ -60,13 +60,13 @@ Partial Public Class Imprimir
         If textoObservaciones.Length > numCaracteres Then
             cadena = cadena & Mid(textoObservaciones, i, numCaracteres) & vbCrLf
             i = numCaracteres + 1
-            While i < textoObservaciones.Length
-                If textoObservaciones.Substring(i).Length > numCaracteres Then
+            While i <= textoObservaciones.Length
+                If textoObservaciones.Substring(i - 1).Length > numCaracteres Then
                     cadena = cadena & Mid(textoObservaciones, i, numCaracteres) & vbCrLf
                     i = i + numCaracteres
                 Else
                     cadena = cadena & textoObservaciones.Substring(i - 1) & vbCrLf
-                    i = textoObservaciones.Length
+                    i = textoObservaciones.Length + 1
                 End If
             End While
 
@@ -401,7 +401,7 @@ Partial Public Class Imprimir
                         cadena = cadena & vbCrLf
                         If texto.Length > numCaracteres Then
                             Dim ind As Integer = 1
-                            While ind < texto.Length
+                            While ind <= texto.Length
                                 cadena = cadena & Mid(texto, ind, numCaracteres) & vbCrLf
                                 ind = ind + numCaracteres
                             End While

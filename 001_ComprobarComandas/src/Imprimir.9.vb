@@ -251,7 +251,7 @@ Partial Public Class Imprimir
         texto &= CrearGuiones(numCaracteres) & vbCrLf
 
         txt_linea = DateTime.Now.ToShortDateString
-        Dim txtHora As String = Format(Date.Now, "hh:mm")
+        Dim txtHora As String = Format(Date.Now, "HH:mm")
         ' The date is left-aligned and the time right-aligned, so together they fill the width.
         While txtHora.Length < numCaracteres - txt_linea.Length 'La fecha tiene que caber en el alto
             txtHora = " " & txtHora
@@ -288,7 +288,7 @@ Partial Public Class Imprimir
             Dim lector2 = bd.ConsultaBD("Select * from datosimpresion where numlinea < 5 order by numlinea asc")
             Dim txt As String
             While lector2.Read
-                txt = TextoCentro(lector2.Item("contenido"), numCaracteres)
+                txt = TextoCentro(IIf(IsDBNull(lector2.Item("contenido")), "", lector2.Item("contenido")), numCaracteres)
                 ' Header rows 0 to 4 that centre to only spaces are skipped, so empty header slots
                 ' take no paper.
                 If Trim(txt).Length > 0 Then
@@ -361,7 +361,7 @@ Partial Public Class Imprimir
         Dim lector2 = bd.ConsultaBD("Select * from datosimpresion where numlinea < 5 order by numlinea asc")
         Dim txt As String
         While lector2.Read
-            txt = TextoCentro(lector2.Item("contenido"), numCaracteres)
+            txt = TextoCentro(IIf(IsDBNull(lector2.Item("contenido")), "", lector2.Item("contenido")), numCaracteres)
             If Trim(txt).Length > 0 Then
                 cabecera &= txt & vbCrLf
             End If
@@ -428,7 +428,7 @@ Partial Public Class Imprimir
         Dim lector2 = bd.ConsultaBD("Select * from datosimpresion where numlinea < 5 order by numlinea asc")
         Dim txt As String
         While lector2.Read
-            txt = TextoCentro(lector2.Item("contenido"), numCaracteres)
+            txt = TextoCentro(IIf(IsDBNull(lector2.Item("contenido")), "", lector2.Item("contenido")), numCaracteres)
             If Trim(txt).Length > 0 Then
                 cabecera &= txt & vbCrLf
             End If
@@ -604,7 +604,7 @@ Partial Public Class Imprimir
                 TextoFinal &= Mid(texto, pos, numCaracteres) & vbCrLf
                 pos = numCaracteres + 1
                 While pos <= texto.Length
-                    If texto.Substring(pos).Length > numCaracteres Then
+                    If texto.Substring(pos - 1).Length > numCaracteres Then
                         TextoFinal &= Mid(texto, pos, numCaracteres) & vbCrLf
                         pos += numCaracteres
                     Else

@@ -79,9 +79,9 @@ Partial Public Class Imprimir
                     If IO.File.Exists(rutaFotosProductos & dr.Item("datoa")) Then
                         logoTicket.Load(rutaFotosProductos & dr.Item("datoa"))
                     End If
-                    dr.Close()
                 End If
             End If
+            dr.Close()
         Catch ex As Exception
             ObtenerDisTicketOnOff = False
         End Try
@@ -111,6 +111,7 @@ Partial Public Class Imprimir
         If dr.Read Then
             DatosImpresionVacio = False
         End If
+        dr.Close()
     End Function
 
     Public Sub CrearDiseñoTicketPredefinido()
@@ -149,6 +150,7 @@ Partial Public Class Imprimir
             bd.Insert_BD_Local("DatosImpresion", strInsert, "", False, "")
 
         End If
+        dr.Close()
 
         'Numero y fecha de factura correspondiente
         strInsert = "NumLinea=" & 5 & "|"

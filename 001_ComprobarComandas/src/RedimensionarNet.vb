@@ -178,11 +178,12 @@ Public Class RedimensionarNet
         'Entonces reducimos el formulario. Incluidos los componentes, tamaño y fuentes.
         Dim anchoAnt As Integer = form.Width
         Dim altoAnt As Integer = form.Height
-        Dim anchoNue As Integer
-        Dim altoNue As Integer
+        Dim anchoNue As Integer = anchoAnt
+        Dim altoNue As Integer = altoAnt
         ' A form still at its MinimumSize is taken as its design size and is scaled to the working
         ' area. For example, a minimum of 1400x1050 with a working area of 1366x728 gives ratios
-        ' of about 0.976 and 0.693.
+        ' of about 0.976 and 0.693. Any other form keeps its size, raised to the minimum where it
+        ' is smaller.
         If anchoAnt = form.MinimumSize.Width Or altoAnt = form.MinimumSize.Height Then 'es el tamaño original, pasado por parámetro. 
             anchoNue = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width 'para forzar a que calcule las dimensiones
             altoNue = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height

@@ -127,13 +127,16 @@ Public Class impresionTicket
             ' RAW makes the spooler pass the bytes to the printer without rendering them.
             di.pDataType = "RAW"
             ' If any of the three steps fails, PrinterOpen stays False and every later
-            ' EnviarComando returns False.
+            ' EnviarComando returns False; what was already opened is closed again.
             If (OpenPrinter(szPrinterName.Normalize, hPrinter, System.IntPtr.Zero)) Then
                 If (StartDocPrinter(hPrinter, 1, di)) Then
                     If (StartPagePrinter(hPrinter)) Then
                        PrinterOpen = True
+                    Else
+                        EndDocPrinter(hPrinter)
                     End If
                 End If
+                If Not PrinterOpen Then ClosePrinter(hPrinter)
             End If
         End If
         OpenPrint = PrinterOpen

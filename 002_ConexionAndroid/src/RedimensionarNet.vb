@@ -202,13 +202,13 @@ Public Class RedimensionarNet
     End Sub
     ''' <summary>
     ''' If the form is at its minimum width or height, it is grown to the working area. Otherwise
-    ''' ancho and alto start at 0 and are raised to the minimum size.
+    ''' it keeps its size, raised to the minimum size where it is smaller.
     ''' </summary>
     Public Sub ReducirResolucion(form As Control)
         Dim tam_x As Integer = form.Width
         Dim tam_y As Integer = form.Height
-        Dim ancho As Integer
-        Dim alto As Integer
+        Dim ancho As Integer = tam_x
+        Dim alto As Integer = tam_y
         If tam_x = form.MinimumSize.Width Or tam_y = form.MinimumSize.Height Then
             ancho = Screen.PrimaryScreen.WorkingArea.Width
             alto = Screen.PrimaryScreen.WorkingArea.Height
