@@ -52,7 +52,7 @@ Public Class ClasesCompartidasTests
         Assert.That({dr("Fecha"), dr("Mesa"), dr("Total"), dr("ImpuestoIncluido"), dr("Observaciones")}, [Is].EqualTo(New Object() {New Date(2026, 12, 15), 4, 2.5, True, "sin sal, l´agua"}))
         Assert.That(bd.ConsultaBD_DataTable("select Numero from Cabecera_Factura_Temp").Rows.Count, [Is].EqualTo(1))
         Assert.That(bd.GrabacionBD("update Cabecera_Factura_Temp set Mesa = 5"), [Is].EqualTo(1))
-        Assert.That(bd.GrabacionBD("update TablaQueNoExiste set Mesa = 5"), [Is].EqualTo(0))
+        Assert.That(bd.GrabacionBD("update TablaQueNoExiste set Mesa = 5"), [Is].EqualTo(-1))
         bd.Delete_BD_Local("Cabecera_Factura_Temp", "", False, "Numero=7")
         Assert.That(Valor("hosteleria.mdb", "select count(*) from Cabecera_Factura_Temp"), [Is].EqualTo(0))
         Assert.That(Mensajes, [Is].Empty)
@@ -68,6 +68,9 @@ Public Class ClasesCompartidasTests
         bd.Update_BD_Local("Cabecera_Factura_Temp", "Total=2,5|Observaciones=con sal|", "", False, "Numero=7", True, "3", "Total|Observaciones|", "", 4)
         Assert.That(Valor("hosteleria.mdb", "select Cod_Incidencia || ';' || Tabla || ';' || CodTabla || ';' || Dato1 || ';' || Dato1_Anterior || ';' || Dato1_Nuevo || ';' || Dato2 || ';' || Dato2_Anterior || ';' || Dato2_Nuevo || ';' || codEmpleado_Autor from Incidencias"),
                     [Is].EqualTo("3;Cabecera_Factura_Temp;Numero=7;Total;;;Observaciones;SIN SAL;CON SAL;4"))
+
+        bd.Update_BD_Local("Cabecera_Factura_Temp", "Total=3|", "", False, "Numero=7", True, "3", "Importe||", "", 4)
+        Assert.That(Valor("hosteleria.mdb", "select Total || ' ' || (select count(*) from Incidencias) from Cabecera_Factura_Temp"), [Is].EqualTo("3.0 1"))
     End Sub
 
     <Test>
@@ -77,8 +80,10 @@ Public Class ClasesCompartidasTests
         File.WriteAllText(tienda, "")
         File.WriteAllText(servidor, "")
         Try
+            Ejecutar("hosteleria.mdb", "create unique index linea on DatosImpresion (NumLinea)")
             Dim bd = ConexionAndroid.ConexionNet.AbrirConexion()
             bd.Insert_BD_Local("DatosImpresion", "NumLinea=1|Contenido=Bar Pepe|", "", True)
+            bd.Insert_BD_Local("DatosImpresion", "NumLinea=1|Contenido=Bar Pepa|", "", True)
             bd.Delete_BD_Local("DatosImpresion", "Servidor", True, "NumLinea=1")
             Assert.That(File.ReadAllLines(tienda), [Is].EqualTo({"Insert into DatosImpresion (NumLinea, Contenido) values (1, 'Bar Pepe')"}))
             Assert.That(File.ReadAllLines(servidor), [Is].EqualTo({"Delete from DatosImpresion where NumLinea=1"}))

@@ -105,7 +105,7 @@ Public Class ConexionNet
 
 
         Dim oleDbComm As OleDbCommand
-        Dim resultado As Integer = 0
+        Dim resultado As Integer = -1
 
         oleDbComm = New OleDbCommand
 
@@ -179,8 +179,7 @@ Public Class ConexionNet
             End If
             Consulta = "Insert into " & Tabla & " " & lineaCampos & " values " & lineaValores
 
-            GrabacionBD(Consulta)
-            If Migracion Then
+            If GrabacionBD(Consulta) >= 0 And Migracion Then
                 GenerarLineaSql(Consulta, tienda)
             End If
         End If
@@ -240,8 +239,7 @@ Public Class ConexionNet
             GenerarIncidencia(Tabla, condicion, lineaValores, DetalleModificacion, CodIncidencia, codEmpleado_autor, textolibreincidencia)
         End If
 
-        GrabacionBD(Consulta)
-        If Migracion Then
+        If GrabacionBD(Consulta) >= 0 And Migracion Then
             GenerarLineaSql(Consulta, tienda)
         End If
 
@@ -256,8 +254,7 @@ Public Class ConexionNet
             Consulta = "Delete from " & Tabla & " where " & condicion
         End If
 
-        GrabacionBD(Consulta)
-        If Migracion Then
+        If GrabacionBD(Consulta) >= 0 And Migracion Then
             GenerarLineaSql(Consulta, tienda)
         End If
 
@@ -408,7 +405,7 @@ Public Class ConexionNet
 
         If DetalleModificacion = "" Then ' Esto es que he venido de una borradura
             cadena = "Insert into Incidencias (Fecha,Hora,Cod_Incidencia,Tabla,CodTabla,Dato1,Dato1_Anterior,Dato1_Nuevo,Dato2,Dato2_Anterior,Dato2_Nuevo,Dato3,Dato3_Anterior,Dato3_Nuevo,TextoLibreIncidencia, codEmpleado_Autor) values ('" _
-                    & System.DateTime.Now.ToShortDateString & "', '" & System.DateTime.Now.ToShortTimeString & "', " & codigoIncidencia & ", '" & Tabla & "', '" & Replace(condicion, "'", "''") & "', '','','', '','','', '','','','" & textolibreincidencia & "'," & codEmpleado_Autor & ")"
+                    & System.DateTime.Now.ToShortDateString & "', '" & System.DateTime.Now.ToShortTimeString & "', " & codigoIncidencia & ", '" & Tabla & "', '" & Replace(condicion, "'", "''") & "', '','','', '','','', '','','','" & Replace(textolibreincidencia, "'", "''") & "'," & codEmpleado_Autor & ")"
             GrabacionBD(cadena)
         Else
             DetalleModificacion1 = Split(DetalleModificacion, "|")(0)
@@ -420,7 +417,7 @@ Public Class ConexionNet
             If HayCambiosEnCampos(Tabla, condicion, cadenaValores, DetalleModificacion1, ValorAnterior1, ValorNuevo1, DetalleModificacion2, ValorAnterior2, ValorNuevo2, DetalleModificacion3, ValorAnterior3, ValorNuevo3) Then
                 cadena = "Insert into Incidencias (Fecha,Hora,Cod_Incidencia,Tabla,CodTabla,Dato1,Dato1_Anterior,Dato1_Nuevo,Dato2,Dato2_Anterior,Dato2_Nuevo,Dato3,Dato3_Anterior,Dato3_Nuevo,TextoLibreIncidencia, codEmpleado_Autor) " & _
                 "values ('" _
-                    & System.DateTime.Now.ToShortDateString & "', '" & System.DateTime.Now.ToShortTimeString & "', " & codigoIncidencia & ", '" & Tabla & "', '" & Replace(condicion, "'", "''") & "', '" & DetalleModificacion1 & "','" & ValorAnterior1 & "','" & ValorNuevo1 & "', '" & DetalleModificacion2 & "','" & ValorAnterior2 & "','" & ValorNuevo2 & "', '" & DetalleModificacion3 & "','" & ValorAnterior3 & "','" & ValorNuevo3 & "','" & textolibreincidencia & "'," & codEmpleado_Autor & ")"
+                    & System.DateTime.Now.ToShortDateString & "', '" & System.DateTime.Now.ToShortTimeString & "', " & codigoIncidencia & ", '" & Tabla & "', '" & Replace(condicion, "'", "''") & "', '" & DetalleModificacion1 & "','" & ValorAnterior1 & "','" & ValorNuevo1 & "', '" & DetalleModificacion2 & "','" & ValorAnterior2 & "','" & ValorNuevo2 & "', '" & DetalleModificacion3 & "','" & ValorAnterior3 & "','" & ValorNuevo3 & "','" & Replace(textolibreincidencia, "'", "''") & "'," & codEmpleado_Autor & ")"
 
                 GrabacionBD(cadena)
             End If
@@ -453,7 +450,7 @@ Public Class ConexionNet
         cadena = cadena & " from " & Tabla & " where " & condicion
         dr = ConsultaBD(cadena)
 
-        If dr.Read Then ' Existe 
+        If dr IsNot Nothing AndAlso dr.Read Then ' Existe 
             'VERIFICAR SI HAY CAMBIOS
             ' Si (diferentes)
             '     Anota la incidencia 
@@ -531,8 +528,9 @@ Public Class ConexionNet
                 On Error GoTo 0
             End If
         Else
-            ' Como el registro no existe, no genero incidencia
+            ' Como el registro no existe (o no se ha podido leer), no genero incidencia
         End If
+        If dr IsNot Nothing Then dr.Close()
 
         ValorAnterior1 = Replace(ValorAnterior1, "'", "''")
         ValorAnterior2 = Replace(ValorAnterior2, "'", "''")
