@@ -287,7 +287,12 @@ Public Class ClasesCompartidasTests
         Ejecutar("hosteleria.mdb", "insert into colores (id_color, Color_Padre, color_Hijo, color_Letra, color_Boton, Color_Barras, color_Marco_Boton) values (1, '1, 1, 1', '1, 1, 1', '1, 1, 1', '1, 1, 1', '1, 1, 1', '1, 1, 1'), (2, '10, 20, 30', '40, 50, 60', '70, 80, 90', '100, 110, 120', '130, 140, 150', '160, 170, 180')")
         Using f As New ConexionAndroid.FrmOpciones
             f.Button2.Tag = "&"
+            Dim fechas() As DateTimePicker = {New DateTimePicker, New DateTimePicker}
+            f.Controls.Add(fechas(0))
+            f.PanelFondo.Controls.Add(fechas(1))
+            Dim fondo As Color = fechas(0).BackColor
             Colorear().ColorearFormulario(f)
+            Assert.That(fechas.Select(Function(d) d.BackColor), [Is].EqualTo({fondo, fondo}))
             Assert.That(f.PanelFondo.BackColor, [Is].EqualTo(Color.FromArgb(10, 20, 30)))
             Assert.That(f.fr_SeparacionSuperior.BackColor, [Is].EqualTo(Color.FromArgb(130, 140, 150)))
             Assert.That(f.Label3.ForeColor, [Is].EqualTo(Color.FromArgb(70, 80, 90)))

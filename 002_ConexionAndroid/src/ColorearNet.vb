@@ -412,6 +412,7 @@ Public Class ColorearNet
 
             restriccion = False
         End If
+        reader.Close()
 
         Return restriccion
 
@@ -514,6 +515,8 @@ Public Class ColorearNet
                         cc.Enabled = False
                     End If
 
+                Else
+                    colorFondo = Nothing
                 End If
 
                 If TypeOf (cc) Is DateTimePicker Then
@@ -574,7 +577,7 @@ Public Class ColorearNet
 
                 Else
                     'Colorear Button
-                    cc.BackColor = Color.FromArgb(colorFondo(0), colorFondo(1), colorFondo(2))
+                    If colorFondo IsNot Nothing Then cc.BackColor = Color.FromArgb(colorFondo(0), colorFondo(1), colorFondo(2))
                     If TypeOf (cc) Is Button Then
                         Dim C As Button
                         C = cc
@@ -602,6 +605,7 @@ Public Class ColorearNet
                             End If
 
                         End If
+                        reader.Close()
                     End If
                 End If
 
@@ -701,6 +705,8 @@ Public Class ColorearNet
                     If listaRestricciones.Contains(c.Name) Then
                         c.Enabled = False
                     End If
+                Else
+                    colorFondo = Nothing
                 End If
 
                 If TypeOf (c) Is DateTimePicker Then
@@ -757,7 +763,7 @@ Public Class ColorearNet
 
                 Else
                     'Colorear Button
-                    c.BackColor = Color.FromArgb(colorFondo(0), colorFondo(1), colorFondo(2))
+                    If colorFondo IsNot Nothing Then c.BackColor = Color.FromArgb(colorFondo(0), colorFondo(1), colorFondo(2))
                     If TypeOf (c) Is Button Then
                         Dim boton As Button
                         boton = c
@@ -779,6 +785,7 @@ Public Class ColorearNet
                             End If
 
                         End If
+                        reader.Close()
                     End If
                 End If
 
@@ -932,6 +939,8 @@ Public Class ColorearNet
                     reader.Close()
                     NewCon.GrabacionBD("Insert into traducciones (identificador,caption) values (" & identificador & ",'" & Replace(cadena, "'", "''") & "')")
                     identificador = identificador + 1
+                Else
+                    reader.Close()
                 End If
             End If
         Next
