@@ -130,8 +130,8 @@ Public Class ConexionAndroidTests
             "insert into Empleados values(1,'Ana','','')", "Update opciones set nomempleado = 'Ana G.', codEmp= 1",
             "insert into Salones values(1, 'Terraza', 2,0.5,'#4D01579B')", "insert into Salones values(2, 'Comedor', 1,0,'#3301579B')",
             "insert into Mesas values(4, 5, 1,0,'#4D01579B')",
-            "insert into Familias values(3, 'Bebidas', '#F5B7B1','', 1, 0, 0)",
-            "insert into productos values(7,'Caña',1.5,'','',0,3,10,2)",
+            "insert into Familias values(3, 'Bebidas', '#F5B7B1','SinImagen.png', 1, 0, 0)",
+            "insert into productos values(7,'Caña',1.5,'','SinImagen.png',0,3,10,2)",
             "insert into cabeceraPedido (numero, estado, total, empleado, codEmp, salon, mesa, fecha, hora, terminal) values (20, 0, 3, 'Ana',1,1,4,'15/12/2026','13:00','TER010')",
             "update mesas set ocupada=1 where codigo=4",
             "insert into  DetallePedido (codigo ,numpedido, mesa, salon, empleado, nombre, precio, cantidad, estado, precioUnit, impuesto, tipoimpuesto) values (7,20 , '4', '1', 'Ana','Caña', 3, '2', 0,1.5,0.27,10)",
@@ -159,7 +159,7 @@ Public Class ConexionAndroidTests
         EnviarDatos(1)
         Dim inserciones = File.ReadAllText(Path.Combine(Drive, "migracion1")).Split("|"c).Where(Function(s) s.StartsWith("insert", StringComparison.OrdinalIgnoreCase) Or s.StartsWith("update", StringComparison.OrdinalIgnoreCase))
         Assert.That(inserciones, [Is].EqualTo({"insert into relacionesfijas (indice, daton) values ('exportacion',1)",
-                                               "insert into productos values(8,'DeMenu',0,'','',0,6,0,0)",
+                                               "insert into productos values(8,'DeMenu',0,'','SinImagen.png',0,6,0,0)",
                                                "insert into RelacionesFijas (indice, datoa) values ('nomprograma','HOSTELERIA')",
                                                "insert into RelacionesFijas (indice, daton) values ('dispositivo', 1)"}))
     End Sub
@@ -173,6 +173,25 @@ Public Class ConexionAndroidTests
         Dim guion As String = File.ReadAllText(Path.Combine(Drive, "migracion1"))
         Assert.That(guion, Does.StartWith("2|delete from relacionesFijas"))
         Assert.That(guion.Split("|"c).Count(Function(s) s.Contains("'nomprograma','HOSTELERIA'")), [Is].EqualTo(1))
+    End Sub
+
+    <Test>
+    Public Sub EnviarDesdeLaLista_CadaEnvioGuardaSoloSuGuionSinRomperElUpdate()
+        Guardar("RutaGD", Drive)
+        Ejecutar("hosteleria.mdb", "insert into DispositivosMoviles values ('ID1', 1000, '15/12/2026', 'pepe@gmail.com', 'M1', 'Movil');" &
+                 "insert into ObsPredefinidas values (1, 'Sin sal', 1)")
+        Dim guion As String = "insert into dispositivosmoviles values('ID1',1000,'15/12/2026')|insert into ObsPredefinidas (cod, descripcion, posicion) values(1,'Sin sal',1)|"
+        Dim escritos As New List(Of String)
+        ' Mono busca las columnas de la rejilla por su nombre exacto ("borrar" no es "Borrar"), asi
+        ' que el clic en la lista no llega a exportarTodos: se llama como lo hace el clic.
+        EnPantalla(Of frmPrincipal)(AddressOf Opciones.lblAltacomandas.PerformClick, Sub(f)
+                                                                                      For i = 1 To 2
+                                                                                          f.exportarTodos()
+                                                                                          escritos.Add(File.ReadAllText(Path.Combine(Drive, "migracion")))
+                                                                                      Next
+                                                                                  End Sub)
+        Assert.That(escritos, [Is].EqualTo({guion, guion}))
+        Assert.That(Mensajes, [Is].Empty)
     End Sub
 
     <TestCase("pepe@gmail.com", False, True)>

@@ -32,9 +32,10 @@ Public Class FrmOpciones
         procesador = ""
 
         Dim strConexion As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Application.StartupPath & "\Informes.mdb"
+        Dim con As OleDb.OleDbConnection = Nothing
         Try
 
-            Dim con As New OleDb.OleDbConnection(strConexion)
+            con = New OleDb.OleDbConnection(strConexion)
             con.Open()
             Dim bd As New ConexionNet(con)
             Dim dr As OleDb.OleDbDataReader
@@ -48,6 +49,7 @@ Public Class FrmOpciones
         Catch ex As Exception
             ' Any failure reading Informes.mdb, including a missing ACE OLE DB provider, starts
             ' the installer from the program folder and leaves disco and procesador empty.
+            If con IsNot Nothing Then con.Close()
             Process.Start(Application.StartupPath & "\AccessDatabaseEngine.exe")
 
         End Try
@@ -105,9 +107,10 @@ Public Class FrmOpciones
         dr = bd.ConsultaBD("select daton from relaciones_fijas where indice='exportacion'")
         If dr.Read Then
             num = dr.Item("daton")
+            dr.Close()
             bd.GrabacionBD("update relaciones_fijas set daton= " & num + 1 & " where indice='exportacion'")
         Else
-
+            dr.Close()
             bd.GrabacionBD("insert into relaciones_fijas (indice, daton) values ('exportacion'," & num + 1 & ")")
         End If
 
@@ -164,7 +167,7 @@ Public Class FrmOpciones
                             ExportarPedidos()
 
                             If tipo_programa = "TPVHOSTELERIA" Then
-                                CadenaAEnviar += "insert into RelacionesFijas (indice, datoa) values (''VB6'',''NO'')|"
+                                CadenaAEnviar += "insert into RelacionesFijas (indice, datoa) values ('VB6','NO')|"
                             End If
                         ' nomprograma is removed in EliminarTodos and set again here as the last
                         ' statement before each device's own line.
@@ -269,7 +272,7 @@ Public Class FrmOpciones
                 ' becomes "12.50". The other exports do the same.
                 If precio.Contains(",") Then precio = precio.Replace(",", ".")
                 Dim color As String = ""
-                Dim foto As String = IIf(IsDBNull(dr.Item("foto").ToString), "SinImagen.png", dr.Item("foto").ToString)
+                Dim foto As String = IIf(IsDBNull(dr.Item("foto")), "SinImagen.png", dr.Item("foto").ToString)
                 If foto.Length > 0 Then foto = foto.Replace("'", "")
 
                 Dim numerica As String = dr.Item("DescNumerica").ToString
@@ -332,7 +335,7 @@ Public Class FrmOpciones
                 Dim total As String = dr.Item("total").ToString
                 If total.Contains(",") Then total = total.Replace(",", ".")
                 Dim consultaCabecera As String = "insert into cabeceraPedido (numero, estado, total, empleado, codEmp, salon, mesa, fecha, hora, terminal) " &
-                                                    "values (" & dr.Item("numero") & ", 0, " & total & ", '" & dr.Item("camarero") & "'," & dr.Item("codigo_camarero") & "," &
+                                                    "values (" & dr.Item("numero") & ", 0, " & total & ", '" & dr.Item("camarero").ToString.Replace("'", "-") & "'," & dr.Item("codigo_camarero") & "," &
                                                     dr.Item("zona_venta") & "," & dr.Item("mesa") & "," & "'" & dr.Item("fecha") & "'," & "'" & dr.Item("hora") & "'," & "'TER010'" & ")|"
 
                 ' This update only finds tables that ExportarMesas inserted earlier in the same
@@ -357,7 +360,7 @@ Public Class FrmOpciones
                     If tipoimpuesto.Contains(",") Then tipoimpuesto = tipoimpuesto.Replace(",", ".")
 
                     Dim consuktaDetalle As String = "insert into  DetallePedido (codigo ,numpedido, mesa, salon, empleado, nombre, precio, cantidad, estado, precioUnit, impuesto, tipoimpuesto) values " &
-                                                         "(" & dr2.Item("codigo") & "," & dr.Item("numero") & " , '" & dr.Item("mesa") & "', '" & dr.Item("zona_venta") & "', " & "'" & dr.Item("camarero") & "','" & producto & "', " & preciou & ", '" & dr2.Item("unidades") & "', " & 0 & "," & precioUnit & "," & impuesto & "," & tipoimpuesto & ")|"
+                                                         "(" & dr2.Item("codigo") & "," & dr.Item("numero") & " , '" & dr.Item("mesa") & "', '" & dr.Item("zona_venta") & "', " & "'" & dr.Item("camarero").ToString.Replace("'", "-") & "','" & producto & "', " & preciou & ", '" & dr2.Item("unidades") & "', " & 0 & "," & precioUnit & "," & impuesto & "," & tipoimpuesto & ")|"
 
                     CadenaAEnviar += consuktaDetalle
                 End While
@@ -490,7 +493,7 @@ Public Class FrmOpciones
             Dim codigo As String = CStr(dr.Item("codigo").ToString)
             Dim nombre As String = CStr(dr.Item("nombre").ToString.Replace("'", "-"))
             Dim mitadColor As String = "01579B"
-            Dim imagen As String = IIf(IsDBNull(dr.Item("imagen").ToString), "SinImagen.png", CStr(dr.Item("imagen").ToString.Replace("'", "-")))
+            Dim imagen As String = IIf(IsDBNull(dr.Item("imagen")), "SinImagen.png", CStr(dr.Item("imagen").ToString.Replace("'", "-")))
             Dim orden As String = CStr(dr.Item("orden").ToString)
             Dim menu As String = IIf(dr.Item("menu").ToString = "False", "0", "1")
 
@@ -542,6 +545,7 @@ Public Class FrmOpciones
     End Sub
     Public Sub exportarTodos()
 
+        CadenaAEnviar = ""
         Label1.Visible = True
         exportarNumpedido()
         exportarOpciones()
@@ -553,7 +557,7 @@ Public Class FrmOpciones
         ExportarProductos()
         If tipo_programa = "TPVHOSTELERIA" Then
 
-            CadenaAEnviar += "insert into RelacionesFijas (indice, datoa) values (''VB6'',''NO'')|"
+            CadenaAEnviar += "insert into RelacionesFijas (indice, datoa) values ('VB6','NO')|"
         End If
 
         ' Unlike the button, this path skips the deletes and the open orders. It stores the script

@@ -311,7 +311,7 @@ Public Class frmPrincipal
                     precio = precio.Replace(",", ".")
                 End If
                 Dim color As String = ""
-                Dim foto As String = IIf(IsDBNull(reg("foto").ToString), "SinImagen.png", reg("foto").ToString)
+                Dim foto As String = IIf(IsDBNull(reg("foto")), "SinImagen.png", reg("foto").ToString)
                 If foto.Length > 0 Then
                     foto = foto.Replace("'", "")
                 End If
@@ -374,7 +374,7 @@ Public Class frmPrincipal
                     total = total.Replace(",", ".")
                 End If
 
-                Dim cadena As String = "insert into cabeceraPedido (numero, estado, total, empleado, codEmp, salon, mesa, fecha, hora, terminal) values (" & reg("numero") & ", 0, " & total & ", '" & reg("camarero") & "'," & reg("codigo_camarero") & "," & reg("zona_venta") & "," & reg("mesa") & "," & "'" & reg("fecha") & "'," & "'" & reg("hora") & "'," & "'TER010'" & ")|"
+                Dim cadena As String = "insert into cabeceraPedido (numero, estado, total, empleado, codEmp, salon, mesa, fecha, hora, terminal) values (" & reg("numero") & ", 0, " & total & ", '" & reg("camarero").ToString.Replace("'", "-") & "'," & reg("codigo_camarero") & "," & reg("zona_venta") & "," & reg("mesa") & "," & "'" & reg("fecha") & "'," & "'" & reg("hora") & "'," & "'TER010'" & ")|"
                 cadena = cadena & "update mesas set ocupada=1 where codigo=" & reg("mesa") & "|"
                 CadenaAEnviar = CadenaAEnviar & cadena
                 miconsulta = "select * from detalle_factura_temp where num_factura=" & reg("numero")
@@ -518,7 +518,7 @@ Public Class frmPrincipal
             Dim cod As String = reg("codigo").ToString
             Dim nombre As String = reg("nombre").ToString.Replace("'", "-")
             Dim color2 As String = "01579B"
-            Dim foto As String = IIf(IsDBNull(reg("imagen").ToString), "SinImagen.png", reg("imagen").ToString.Replace("'", "-"))
+            Dim foto As String = IIf(IsDBNull(reg("imagen")), "SinImagen.png", reg("imagen").ToString.Replace("'", "-"))
             Dim posicion As String = reg("orden").ToString
             Dim MostrarEnMenu As String = IIf(reg("menu").ToString = "False", "0", "1")
             Dim Precio As String = IIf(IsDBNull(reg("precio")), "0", reg("precio").ToString)
@@ -560,13 +560,14 @@ Public Class frmPrincipal
             Dim idmovil As String = reg("identificador")
             Dim fecha As String = reg("fecha")
             Dim numpedido As Integer = reg("num_factura")
-            Dim sql As String = "insert into dispositivosmoviles values(''" & idmovil & "''," & numpedido & ",''" & fecha & "'')|"
+            Dim sql As String = "insert into dispositivosmoviles values('" & idmovil & "'," & numpedido & ",'" & fecha & "')|"
             CadenaAEnviar = CadenaAEnviar & sql
         End While
         reg.Close()
     End Sub
 
     Sub exportarTodos()
+        CadenaAEnviar = ""
         Label1.Visible = True
         exportarNumpedido()
         exportarOpciones()
@@ -577,10 +578,10 @@ Public Class frmPrincipal
         ExportarFamilias()
         ExportarProductos()
         If (tipo_programa = "TPVHOSTELERIA") Then
-            CadenaAEnviar = CadenaAEnviar & "insert into RelacionesFijas (indice, datoa) values (''VB6'',''NO'')|"
+            CadenaAEnviar = CadenaAEnviar & "insert into RelacionesFijas (indice, datoa) values ('VB6','NO')|"
         End If
 
-        Principal.EjecutarConsulta("update comandas set Campo1='" & CadenaAEnviar & "' where Email='" & Replace(correo, "'", "''") & "' and terminal='" & Principal.disco_num & Principal.procesador & "' and campo2='" & Replace(idMovil, "'", "''") & "'")
+        Principal.EjecutarConsulta("update comandas set Campo1='" & Replace(CadenaAEnviar, "'", "''") & "' where Email='" & Replace(correo, "'", "''") & "' and terminal='" & Principal.disco_num & Principal.procesador & "' and campo2='" & Replace(idMovil, "'", "''") & "'")
         crearArchivo()
     End Sub
 
@@ -769,8 +770,9 @@ Public Class frmPrincipal
         Dim ruta As String = Application.StartupPath + "\Informes.mdb"
         Dim cadena As String
         cadena = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & ruta
+        Dim conex As OleDb.OleDbConnection = Nothing
         Try
-            Dim conex As New OleDb.OleDbConnection(cadena)
+            conex = New OleDb.OleDbConnection(cadena)
             conex.Open()
             'Al crear un objeto de clase conexion le pasamos la conexion abierta a la BD
             Dim obj As New ConexionNet(conex)
@@ -783,6 +785,7 @@ Public Class frmPrincipal
             'Cerramos la conexión con la bd
             conex.Close()
         Catch ex As Exception
+            If conex IsNot Nothing Then conex.Close()
             MsgBox("Tiene que instalar el framework 4.0")
         End Try
     End Sub
