@@ -48,10 +48,11 @@ Module Principal
     ''' </summary>
     Public Function EjecutarConsulta(ByVal consulta As String) As Boolean
         Dim resuelto As Boolean
+        ' This local shadows the module-level con, so the shared field is never set or closed
+        ' here.
+        Dim con As OleDb.OleDbConnection = Nothing
         Try
-            ' This local shadows the module-level con, so the shared field is never set or closed
-            ' here.
-            Dim con As OleDb.OleDbConnection = AbrirConexion()
+            con = AbrirConexion()
             If con.State = ConnectionState.Open Then
                 Dim cmd As New OleDb.OleDbCommand
                 Dim consSql As String = ""
@@ -64,6 +65,7 @@ Module Principal
             End If
             con.Close()
         Catch ex As Exception
+            If con IsNot Nothing Then con.Close()
             MsgBox(ex.ToString)
         End Try
         Return resuelto
