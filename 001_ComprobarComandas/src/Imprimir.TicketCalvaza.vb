@@ -110,14 +110,7 @@ Partial Public Class Imprimir
 
             End If
             Dim Fecha As String = Date.Now.ToString("dd/MM/yyyy HH:mm")
-            Dim direccion As String = "Xxxxxx Xxxxxx"
-            Dim Direccion2 As String = "Xxxxxx Xxxxx Xxxxxxxx"
-            Dim NumCif As String = "XNNNNNNNNN"
-            Dim numTelf As String = "NNNNNNNNN"
-            Dim direccionWeb As String = "Xxxxxxxxxxxxx XXX XX XXXXXXXXXXXXXXXX"
-            Dim direccionEmail As String = "Xxx Xxxxxx xx xxx Xxxxxxxx"
-            Dim blnConTelefono As Boolean = False
-            Dim blnConMail As Boolean = False
+            Dim vendedor As String = "Xxxxxx Xxxxxx"
             ' The document number, date and employee are printed only when numVenta > 0. The item
             ' lines below run for numVenta > -1, so 0 gets item lines without this block.
             If numVenta > 0 Then
@@ -142,10 +135,10 @@ Partial Public Class Imprimir
                                         "      WHERE " & tabla & ".Numero=" & numVenta
                 ' The RIGHT JOINs keep the sale row even when no matching employee or customer
                 ' exists.
-                Dim rs4 As OleDb.OleDbDataReader = bd.ConsultaBD(consulta)
+                Dim rsVenta As OleDb.OleDbDataReader = bd.ConsultaBD(consulta)
                 ' If the sale row is missing, the current date and time and the placeholder name
                 ' stay. An employee code of 0 or less prints "Director" instead of a name.
-                If rs4.Read Then
+                If rsVenta.Read Then
                     '
                     ' Si no está vacío, cargamos los datos, con las funciones
                     '
@@ -155,38 +148,38 @@ Partial Public Class Imprimir
                     If esReimpresion Then
                         ' A reprint shows only the stored date. A first print adds the current
                         ' time to it.
-                        Fecha = Format(IIf(IsDBNull(rs4.Item("fecha")), "", rs4.Item("fecha")), "dd/MM/yy")
+                        Fecha = Format(IIf(IsDBNull(rsVenta.Item("fecha")), "", rsVenta.Item("fecha")), "dd/MM/yy")
                     Else
-                        Fecha = Format(IIf(IsDBNull(rs4.Item("fecha")), "", rs4.Item("fecha")), "dd/MM/yy") & " " & Date.Now.ToString("HH:mm")
+                        Fecha = Format(IIf(IsDBNull(rsVenta.Item("fecha")), "", rsVenta.Item("fecha")), "dd/MM/yy") & " " & Date.Now.ToString("HH:mm")
                     End If
                     '
                     ' Empleado (Nombre)
                     '
-                    direccion = IIf(rs4.Item("empleado") > 0, IIf(IsDBNull(rs4.Item("nomEmpleado")), "", rs4.Item("nomEmpleado")), "Director")
+                    vendedor = IIf(rsVenta.Item("empleado") > 0, IIf(IsDBNull(rsVenta.Item("nomEmpleado")), "", rsVenta.Item("nomEmpleado")), "Director")
                 End If
-                rs4.Close()
+                rsVenta.Close()
                 ' nomTicket from confticket is the default label. The table names below, compared
                 ' in lower case, replace it.
-                Dim numdoc As String = IIf(IsDBNull(rs.Item("nomTicket")), "", rs.Item("nomTicket"))
+                Dim nomTicket As String = IIf(IsDBNull(rs.Item("nomTicket")), "", rs.Item("nomTicket"))
 
                 If LCase(tabla) = "cabecera_albaran" Then
                     'reasignamos l nombre del documento a imprimirse
-                    numdoc = "Albaran:"
+                    nomTicket = "Albaran:"
                 ElseIf LCase(tabla) = "cabecera_abono" Then
                     'reasignamos l nombre del documento a imprimirse
-                    numdoc = "Abono:"
+                    nomTicket = "Abono:"
                 ElseIf LCase(tabla) = "cabecera_boleta" Then
                     'reasignamos l nombre del documento a imprimirse
-                    numdoc = "Boleta:"
+                    nomTicket = "Boleta:"
                 ElseIf LCase(tabla) = "cabecera_factura_temp" Then
                     'reasignamos l nombre del documento a imprimirse
-                    numdoc = "Preticket:"
+                    nomTicket = "Preticket:"
                 End If
 
                 impre.AlignLeft()
                 impre.Bold = False
                 impre.IrTabs(1)
-                texto = AddTextoOnOffNuevo(numdoc & numVenta)
+                texto = AddTextoOnOffNuevo(nomTicket & numVenta)
                 impre.EscribirLetras(texto)
                 ' The date starts at column 50 on the same line as the document number, and the
                 ' empty EscribirLinea ends that line.
@@ -195,7 +188,7 @@ Partial Public Class Imprimir
                 impre.EscribirLetras(texto)
                 impre.EscribirLinea("")
                 ' The confticket label is joined straight to the name with no separator.
-                texto = AddTextoOnOffNuevo(IIf(IsDBNull(rs.Item("Empleado")), "", rs.Item("Empleado")) & direccion)
+                texto = AddTextoOnOffNuevo(IIf(IsDBNull(rs.Item("Empleado")), "", rs.Item("Empleado")) & vendedor)
                 impre.EscribirLinea(texto)
                 '
                 ' Recogemos el codigo del camarero y lo mostramos con su nombre
@@ -239,52 +232,51 @@ Partial Public Class Imprimir
         End If
         texto = " " & vbCrLf
         Dim cuerpoNegrita As Boolean = False
-        Dim blnImpuestos As Boolean = False
+        Dim utilizaSubtotal As Boolean = False
         Dim cuota As String = ""
-        Dim total1fin As String = ""
-        Dim Entrg As String = ""
-        Dim devol As String = ""
-        Dim blnPuntuales As Boolean = False
-        Dim blnImprLineas As Boolean = True
-        Dim titulo_base As String = ""
+        Dim totalFinal As String = ""
+        Dim textoEntrega As String = ""
+        Dim textoCambio As String = ""
+        Dim mostrarTotalLetras As Boolean = False
+        Dim desgloseImpuestos As Boolean = True
+        Dim nomImpuesto As String = ""
         Dim base_imp As String = ""
-        Dim med As String = ""
+        Dim formaPago As String = ""
         Dim textoImpInclu As String = ""
         Dim gracias As String = ""
-        Dim nomserv As String = ""
+        Dim comentarioFinal As String = ""
         Dim numlineasFinal As Integer = 0
-        Dim blnImprimirLasVentas As Boolean = False
-        Dim imprimirObservaciones As Boolean = False
+        Dim ponerCodBarrasDelante As Boolean = False
+        Dim variasLineas As Boolean = False
         '
         ' Recogemos los datos de la confticket
         '
         PrecioUnit = False
-        Dim numCarNeces As Integer = 2
-        Dim rs5 As OleDb.OleDbDataReader = bd.ConsultaBD("select * from confticket")
-        If rs5.Read Then 'Si contiene registro seleccionado
-            cuerpoNegrita = rs5.Item("ennegrita") 'Asignamos a los predeterminados.
-            cuota = rs5.Item("cuota")
-            total1fin = rs5.Item("totalFinal")
-            Entrg = rs5.Item("Entrega")
-            devol = rs5.Item("cambio")
-            blnPuntuales = rs5.Item("mostrarTotalLetras")
+        Dim rsConf As OleDb.OleDbDataReader = bd.ConsultaBD("select * from confticket")
+        If rsConf.Read Then 'Si contiene registro seleccionado
+            cuerpoNegrita = rsConf.Item("ennegrita") 'Asignamos a los predeterminados.
+            cuota = rsConf.Item("cuota")
+            totalFinal = rsConf.Item("totalFinal")
+            textoEntrega = rsConf.Item("Entrega")
+            textoCambio = rsConf.Item("cambio")
+            mostrarTotalLetras = rsConf.Item("mostrarTotalLetras")
             ' -1 is the stored true value. The unit price column also needs at least 32 usable
             ' columns.
-            If rs5.Item("mostrarPunit") = -1 And numCaracteres >= 32 Then
+            If rsConf.Item("mostrarPunit") = -1 And numCaracteres >= 32 Then
                 PrecioUnit = True
             End If
-            titulo_base = rs5.Item("nomImpuesto")
-            base_imp = rs5.Item("base")
-            med = rs5.Item("formapago")
-            gracias = rs5.Item("gracias")
-            textoImpInclu = rs5.Item("impuestosincluidos")
-            nomserv = rs5.Item("comentarioFinal")
+            nomImpuesto = rsConf.Item("nomImpuesto")
+            base_imp = rsConf.Item("base")
+            formaPago = rsConf.Item("formapago")
+            gracias = rsConf.Item("gracias")
+            textoImpInclu = rsConf.Item("impuestosincluidos")
+            comentarioFinal = rsConf.Item("comentarioFinal")
             ' The number of blank lines added at the end of the returned text. Zero or less adds
             ' none.
-            numlineasFinal = rs5.Item("lineasfinTicket")
+            numlineasFinal = rsConf.Item("lineasfinTicket")
             ' The column header row uses the titles set in confticket, prints in bold and is
             ' followed by a rule.
-            texto = LineaDetallesNuevo(imprimirObservaciones, numCaracteres, rs5.Item("unidades"), " " & rs5.Item("descripcion"), rs5.Item("PUnitario"), rs5.Item("total"), PrecioUnit)
+            texto = LineaDetallesNuevo(variasLineas, numCaracteres, rsConf.Item("unidades"), " " & rsConf.Item("descripcion"), rsConf.Item("PUnitario"), rsConf.Item("total"), PrecioUnit)
             impre.Bold = True
             impre.IrTabs(1)
             impre.EscribirLetras(texto)
@@ -292,7 +284,7 @@ Partial Public Class Imprimir
             impre.EscribirLinea("")
             impre.DrawLine()
         End If
-        rs5.Close()
+        rsConf.Close()
         ' These placeholders remain when numVenta is -1 or the header row is not found.
         Dim strTotal As String = "88.888,88"
         Dim strImpuesto As String = "888,88"
@@ -326,11 +318,11 @@ Partial Public Class Imprimir
                 Dim precio As Double = rs.Item("precio")
                 Dim preciounitario As Double = rs.Item("precioUnitario")
                 Dim descrip As String = rs.Item("descripcion")
-                If blnImprimirLasVentas Then
+                If ponerCodBarrasDelante Then
                     Dim codbarras As String = ObtenerCodBarras(rs.Item("codigo"))
                     descrip = IIf(codbarras.Length > 0, codbarras & " - ", "") & descrip
                 End If
-                texto = LineaDetallesNuevo(imprimirObservaciones, numCaracteres, rs.Item("cantidad"), descrip, FormatNumber(preciounitario, numdecimales).ToString, FormatNumber(precio, numdecimales), PrecioUnit)
+                texto = LineaDetallesNuevo(variasLineas, numCaracteres, rs.Item("cantidad"), descrip, FormatNumber(preciounitario, numdecimales).ToString, FormatNumber(precio, numdecimales), PrecioUnit)
                 impre.IrTabs(1)
                 impre.EscribirLetras(texto)
                 impre.EscribirLinea("")
@@ -358,10 +350,10 @@ Partial Public Class Imprimir
             rsFactura.Close()
         Else
             Dim Descripcion As String = "Xxxxxxx Yxxxxxxxxxxxxxxxxxxx Xxxxxxxxxxxxx Xxxxxxxxxxxxxxxxxxx"
-            If blnImprimirLasVentas Then
+            If ponerCodBarrasDelante Then
                 Descripcion = "12345678912 - " & Descripcion
             End If
-            texto = LineaDetalles(imprimirObservaciones, numCaracteres, "88", Descripcion, "8.888,88", "88.888,88", PrecioUnit) & vbCrLf
+            texto = LineaDetalles(variasLineas, numCaracteres, "88", Descripcion, "8.888,88", "88.888,88", PrecioUnit) & vbCrLf
             impre.EscribirLetras(texto)
             impre.EscribirLinea("")
         End If
@@ -375,7 +367,7 @@ Partial Public Class Imprimir
             impre.EscribirLetras(texto)
             impre.EscribirLinea("")
         End If
-        If blnImpuestos Then
+        If utilizaSubtotal Then
             impre.IrTabs(1)
             linea = LineaTotales(strTotal, base_imp)
             texto = TextoDerecha(linea, numCaracteres)
@@ -388,7 +380,7 @@ Partial Public Class Imprimir
         End If
         impre.IrTabs(1)
         impre.Bold = True
-        linea = LineaTotales(strTotalFinal, total1fin)
+        linea = LineaTotales(strTotalFinal, totalFinal)
         texto = TextoDerecha(linea, numCaracteres)
         impre.EscribirLetras(texto)
         impre.Bold = False
@@ -401,18 +393,18 @@ Partial Public Class Imprimir
             ' The tendered line is skipped only when entrega is exactly "0", and the change line
             ' only when cambio is exactly "0,00". Any other spelling of zero, such as "0,00" for
             ' entrega, still prints.
-            linea = LineaTotales(entrega, Entrg)
+            linea = LineaTotales(entrega, textoEntrega)
             texto = TextoDerecha(linea, numCaracteres)
             impre.EscribirLetras(texto)
             impre.EscribirLinea("")
         End If
         If cambio <> "0,00" Then
-            linea = LineaTotales(cambio, devol)
+            linea = LineaTotales(cambio, textoCambio)
             texto = TextoDerecha(linea, numCaracteres)
             impre.EscribirLetras(texto)
             impre.EscribirLinea("")
         End If
-        If blnPuntuales Then
+        If mostrarTotalLetras Then
             texto = texto & " " & vbCrLf
             Dim stotalim As String = FormatNumber(strTotalFinal, numdecimales)
             ' Turns the formatted total into plain decimal text for EnLetras. For example
@@ -425,11 +417,11 @@ Partial Public Class Imprimir
             texto = AddTextoOnOff(linea, numCaracteres, False, HorizontalAlignment.Left)
             impre.EscribirLinea(linea)
         End If
-        If blnImprLineas Then
+        If desgloseImpuestos Then
             texto = texto & CrearGuiones(numCaracteres) & vbCrLf
-            texto = texto & LineaDesglose(numCaracteres, titulo_base, base_imp, cuota) & vbCrLf
+            texto = texto & LineaDesglose(numCaracteres, nomImpuesto, base_imp, cuota) & vbCrLf
             impre.FeedPaper(1)
-            impre.CabeceraImpuestos(titulo_base, base_imp, cuota)
+            impre.CabeceraImpuestos(nomImpuesto, base_imp, cuota)
             '
             ' Necesitamos hacer rellenar con datos de la factura que queremos imprimir.
             '
@@ -440,22 +432,22 @@ Partial Public Class Imprimir
                 '
                 ' Necesitamos saber si el impuesto esta incluido en el precio o no
                 '
-                Dim constante As String = "SELECT tipoimpuesto, Sum(" & detalle & ".impuesto) as val_impuesto, sum(precio) as total, sum(" & detalle & ".descuento) as totalDescuento, impuestoIncluido " &
+                Dim sqlImpuestos As String = "SELECT tipoimpuesto, Sum(" & detalle & ".impuesto) as val_impuesto, sum(precio) as total, sum(" & detalle & ".descuento) as totalDescuento, impuestoIncluido " &
                                   "  From " & detalle & " inner join " & cabecera & " on " & detalle & "." & numero & "=" & cabecera & ".numero" &
                                   " where " & detalle & "." & numero & " = " & numVenta & " group by tipoimpuesto,impuestoIncluido" &
                                   " order by tipoimpuesto"
                 ' Rows are grouped by rate and by impuestoIncluido, so one rate can give two rows.
                 ' Where the tax is included, the summed price already holds it and the base is the
                 ' price minus the tax.
-                Dim rs8 As OleDb.OleDbDataReader = bd.ConsultaBD(constante)
+                Dim rsImpuestos As OleDb.OleDbDataReader = bd.ConsultaBD(sqlImpuestos)
                 Dim total As Double
                 Dim impuesto As Double
-                While rs8.Read
-                    impuesto = rs8.Item("val_impuesto")
-                    If rs8.Item("impuestoincluido") = 0 Then
-                        total = rs8.Item("total")
+                While rsImpuestos.Read
+                    impuesto = rsImpuestos.Item("val_impuesto")
+                    If rsImpuestos.Item("impuestoincluido") = 0 Then
+                        total = rsImpuestos.Item("total")
                     Else
-                        total = rs8.Item("total") - impuesto
+                        total = rsImpuestos.Item("total") - impuesto
                     End If
                     ' Cuts the base to two decimals instead of rounding, whatever numdecimales is.
                     ' For example 10.456 becomes 10.45. Rows whose base ends up as zero are not
@@ -465,11 +457,11 @@ Partial Public Class Imprimir
                         '
                         ' en diferentes líneas.
                         '
-                        totalFinalTicket = totalFinalTicket & LineaDesglose(numCaracteres, rs8.Item("tipoimpuesto") & "%", FormatNumber(total, numdecimales).ToString, FormatNumber(impuesto, numdecimales).ToString) & vbCrLf
-                        impre.DetalleImpuestos(rs8.Item("tipoimpuesto") & "%", FormatNumber(total, numdecimales).ToString, FormatNumber(impuesto, numdecimales).ToString)
+                        totalFinalTicket = totalFinalTicket & LineaDesglose(numCaracteres, rsImpuestos.Item("tipoimpuesto") & "%", FormatNumber(total, numdecimales).ToString, FormatNumber(impuesto, numdecimales).ToString) & vbCrLf
+                        impre.DetalleImpuestos(rsImpuestos.Item("tipoimpuesto") & "%", FormatNumber(total, numdecimales).ToString, FormatNumber(impuesto, numdecimales).ToString)
                     End If
                 End While
-                rs8.Close()
+                rsImpuestos.Close()
             End If
             impre.DrawLine()
         End If
@@ -501,7 +493,7 @@ Partial Public Class Imprimir
             impre.AlignCenter()
             ' The payment method label from confticket is followed by the name of this sale's
             ' payment method.
-            texto = AddTextoOnOffNuevo(med & strFormapago)
+            texto = AddTextoOnOffNuevo(formaPago & strFormapago)
             impre.EscribirLinea(texto)
             texto = AddTextoOnOffNuevo(textoImpInclu)
             If texto.Length > 0 Then
@@ -517,7 +509,7 @@ Partial Public Class Imprimir
             ' línea este completa y dejamos el resto de los caracteres si no suficientes
             ' en la anterior y así sucesivamente hasta la primera.
             '
-            linea = CortarTextoLargo(numCaracteres, nomserv)
+            linea = CortarTextoLargo(numCaracteres, comentarioFinal)
             ' Empty comment text is not printed.
             texto = AddTextoOnOffNuevo(linea)
             If texto.Length > 0 Then
