@@ -30,13 +30,13 @@ Partial Public Class Imprimir
             campoNumero = "num_factura"
         End If
 
-        Dim puntoInicio As String = " " & vbCrLf
+        Dim texto As String = " " & vbCrLf
         Dim ennegrita As Boolean = False
         Dim utilizaSubtotal As Boolean = False
         Dim cuota As String = ""
-        Dim sumaTotal As String = ""
+        Dim totalFinal As String = ""
         Dim textoEntrega As String = ""
-        Dim CambioTot As String = ""
+        Dim textoCambio As String = ""
         Dim mostrarTotalLetras As Boolean = False
         Dim DesgloseImpuestos As Boolean = False
         Dim nomImpuesto As String = ""
@@ -46,12 +46,11 @@ Partial Public Class Imprimir
         Dim ImpuestoMsg As String = ""
         Dim comentarioFinal As String = ""
         Dim finTicket As Integer = 0
-        Dim numProductoCodBarras As Boolean = False
-        Dim varianLineasPdto As Boolean = False
+        Dim ponerCodBarrasDelante As Boolean = False
+        Dim variasLineas As Boolean = False
         ' Reset on every call because LineaDetalles receives this field and a value from an
         ' earlier ticket must not carry over when confticket has no row.
         Me.PrecioUnit = False
-        Dim numDecTotal As Integer = 2
         Dim rDatosCabecera As OleDb.OleDbDataReader = bd.ConsultaBD("select * from confticket")
         ' With no confticket row all labels stay empty, the flags stay False and no heading line
         ' is added.
@@ -59,9 +58,9 @@ Partial Public Class Imprimir
             ennegrita = rDatosCabecera("ennegrita")
             utilizaSubtotal = rDatosCabecera("utilizaSubtotal")
             cuota = rDatosCabecera("cuota")
-            sumaTotal = rDatosCabecera("totalFinal")
+            totalFinal = rDatosCabecera("totalFinal")
             textoEntrega = rDatosCabecera("Entrega")
-            CambioTot = rDatosCabecera("cambio")
+            textoCambio = rDatosCabecera("cambio")
             mostrarTotalLetras = rDatosCabecera("mostrarTotalLetras")
             ' -1 is the true value of the yes/no field. Unit price is shown only if the ticket is
             ' at least 32 characters wide.
@@ -76,14 +75,14 @@ Partial Public Class Imprimir
             ImpuestoMsg = rDatosCabecera("impuestosincluidos")
             comentarioFinal = rDatosCabecera("comentarioFinal")
             finTicket = rDatosCabecera("lineasfinTicket")
-            numProductoCodBarras = CBool(rDatosCabecera("CodBarras_DescProducto"))
-            varianLineasPdto = CBool(rDatosCabecera("VariasLineas_DescProducto"))
+            ponerCodBarrasDelante = CBool(rDatosCabecera("CodBarras_DescProducto"))
+            variasLineas = CBool(rDatosCabecera("VariasLineas_DescProducto"))
             ' The column headings go through the same LineaDetalles as the items, so labels line
             ' up with the item columns.
-            puntoInicio = puntoInicio & LineaDetalles(varianLineasPdto, numCaracteres, rDatosCabecera("unidades"), " " & rDatosCabecera("descripcion"), rDatosCabecera("PUnitario"), rDatosCabecera("total"), Me.PrecioUnit) & vbCrLf
+            texto = texto & LineaDetalles(variasLineas, numCaracteres, rDatosCabecera("unidades"), " " & rDatosCabecera("descripcion"), rDatosCabecera("PUnitario"), rDatosCabecera("total"), Me.PrecioUnit) & vbCrLf
         End If
         rDatosCabecera.Close()
-        puntoInicio = puntoInicio & CrearGuiones(numCaracteres) & vbCrLf
+        texto = texto & CrearGuiones(numCaracteres) & vbCrLf
 
         ' si se indica num de factura, buscar los datos en la BD
         Dim totalSinIva As String = "88.888,88"
@@ -104,12 +103,12 @@ Partial Public Class Imprimir
                 Dim precio As Double = rDetalle("precio")
                 Dim precioUnitario As Double = rDetalle("precioUnitario")
                 Dim nombre As String = rDetalle("descripcion")
-                If numProductoCodBarras Then
+                If ponerCodBarrasDelante Then
                     ' The code is prefixed only when a barcode text comes back non-empty.
                     Dim CodigoNum As String = ObtenerCodBarras(CLng(rDetalle("codigo")))
                     nombre = IIf(CodigoNum.Length > 0, CodigoNum & " - ", "") & nombre
                 End If
-                puntoInicio = puntoInicio & LineaDetalles(varianLineasPdto, numCaracteres, rDetalle("cantidad"), nombre, FormatNumber(precioUnitario, numDecimales, , , ), FormatNumber(precio, numDecimales, , , ), PrecioUnit) & vbCrLf
+                texto = texto & LineaDetalles(variasLineas, numCaracteres, rDetalle("cantidad"), nombre, FormatNumber(precioUnitario, numDecimales, , , ), FormatNumber(precio, numDecimales, , , ), PrecioUnit) & vbCrLf
             End While
             rDetalle.Close()
             'obtener suma total y descuentos de la cabecera
@@ -138,10 +137,10 @@ Partial Public Class Imprimir
 
         Else
             Dim nombre As String = "Xxxxxxx Yxxxxxxxxxxxxxxxxxxx Xxxxxxxxxxxxx Xxxxxxxxxxxxxxxxxxx"
-            If numProductoCodBarras Then nombre = "12345678912 - Xxxxxxx Yxxxxxxxxxxxxxxxxxxx Xxxxxxxxxxxxx Xxxxxxxxxxxxxxxxxxx"
-            puntoInicio = puntoInicio & LineaDetalles(varianLineasPdto, numCaracteres, "88", nombre, "8.888,88", "88.888,88", PrecioUnit) & vbCrLf
+            If ponerCodBarrasDelante Then nombre = "12345678912 - Xxxxxxx Yxxxxxxxxxxxxxxxxxxx Xxxxxxxxxxxxx Xxxxxxxxxxxxxxxxxxx"
+            texto = texto & LineaDetalles(variasLineas, numCaracteres, "88", nombre, "8.888,88", "88.888,88", PrecioUnit) & vbCrLf
         End If
-        puntoInicio = puntoInicio & CrearGuiones(numCaracteres) & vbCrLf
+        texto = texto & CrearGuiones(numCaracteres) & vbCrLf
 
 
         '--- Crear las líneas de totales ---- 
@@ -149,33 +148,33 @@ Partial Public Class Imprimir
         'subtotal
         If utilizaSubtotal Then
             lineaTot = LineaExtremos(numCaracteres, "SubTotal", totalSinIva)
-            puntoInicio = puntoInicio & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, HorizontalAlignment.Left)
+            texto = texto & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, HorizontalAlignment.Left)
             lineaTot = LineaExtremos(numCaracteres, cuota, impuestos)
-            puntoInicio = puntoInicio & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, HorizontalAlignment.Left)
+            texto = texto & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, HorizontalAlignment.Left)
         End If
         'sumatotal
-        lineaTot = LineaTotales(SumaTotalFactura, sumaTotal)
-        puntoInicio = puntoInicio & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, CType(-1, HorizontalAlignment))
+        lineaTot = LineaTotales(SumaTotalFactura, totalFinal)
+        texto = texto & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, CType(-1, HorizontalAlignment))
         ' Exact text comparisons: the caller must pass "0" for no amount tendered and "0,00" for
         ' no change, or the line is printed anyway (e.g. "0.00" or "0,0" would print).
         If entrega <> "0" Then 'no mostrar linea si no hay Entrega 
             lineaTot = LineaTotales(entrega, textoEntrega)
-            puntoInicio = puntoInicio & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, CType(-1, HorizontalAlignment))
+            texto = texto & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, CType(-1, HorizontalAlignment))
         End If
         If cambio <> "0,00" Then 'no mostrar linea si no hay cambio 
-            lineaTot = LineaTotales(cambio, CambioTot)
-            puntoInicio = puntoInicio & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, CType(-1, HorizontalAlignment))
+            lineaTot = LineaTotales(cambio, textoCambio)
+            texto = texto & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, CType(-1, HorizontalAlignment))
         End If
 
 
         If descuento.Length > 0 Then
-            puntoInicio = puntoInicio & CrearGuiones(numCaracteres) & vbCrLf
+            texto = texto & CrearGuiones(numCaracteres) & vbCrLf
             lineaTot = LineaExtremos(numCaracteres, "Descuento Aplicado = ", "-" & descuento)
-            puntoInicio = puntoInicio & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, HorizontalAlignment.Left)
+            texto = texto & AddTextoOnOff(lineaTot, numCaracteres, ennegrita, HorizontalAlignment.Left)
         End If
 
         If mostrarTotalLetras Then
-            puntoInicio = puntoInicio & " " & vbCrLf
+            texto = texto & " " & vbCrLf
             ' EnLetras needs a plain number with a dot for decimals. Example: "1.234,50" loses the
             ' thousands dot to give "1234,50", then becomes "1234.50". This only works if the
             ' formatted text uses "." for thousands and "," for decimals.
@@ -185,14 +184,14 @@ Partial Public Class Imprimir
             lineaTot = EnLetras(totpendEnLetras, Me.nomMoneda)
             lineaTot = CortarTextoLargo(numCaracteres, lineaTot)
 
-            puntoInicio = puntoInicio & AddTextoOnOff(lineaTot, numCaracteres, False, HorizontalAlignment.Left)
+            texto = texto & AddTextoOnOff(lineaTot, numCaracteres, False, HorizontalAlignment.Left)
         End If
 
 
         ' -- IMPUESTOS ---
         If DesgloseImpuestos Then
-            puntoInicio = puntoInicio & CrearGuiones(numCaracteres) & vbCrLf
-            puntoInicio = puntoInicio & LineaDesglose(numCaracteres, nomImpuesto, totalBase, cuota) & vbCrLf
+            texto = texto & CrearGuiones(numCaracteres) & vbCrLf
+            texto = texto & LineaDesglose(numCaracteres, nomImpuesto, totalBase, cuota) & vbCrLf
             If numVenta = -1 Then
                 ' crear ejemplo de desglose de impuestos para presupuestos
                 txtImpuesto = LineaDesglose(numCaracteres, "XX %", "X.XXX,XX", "XX,XX") & vbCrLf
@@ -225,21 +224,21 @@ Partial Public Class Imprimir
                 End While
                 rImpuestos.Close()
             End If
-            puntoInicio = puntoInicio & txtImpuesto
-            puntoInicio = puntoInicio & CrearGuiones(numCaracteres) & vbCrLf
+            texto = texto & txtImpuesto
+            texto = texto & CrearGuiones(numCaracteres) & vbCrLf
         End If
 
         'Espacio desde detalles hasta pie
-        puntoInicio = puntoInicio & " " & vbCrLf
+        texto = texto & " " & vbCrLf
 
         ' Delivery notes get a signature block with date and time instead of payment and closing
         ' text.
         If LCase(tabla) = "cabecera_albaran" Then
-            puntoInicio = puntoInicio & vbCrLf
-            puntoInicio = puntoInicio & vbCrLf
-            puntoInicio = puntoInicio & vbCrLf
-            puntoInicio = puntoInicio & "Firma" & vbCrLf
-            puntoInicio = puntoInicio & CrearGuiones(numCaracteres) & vbCrLf
+            texto = texto & vbCrLf
+            texto = texto & vbCrLf
+            texto = texto & vbCrLf
+            texto = texto & "Firma" & vbCrLf
+            texto = texto & CrearGuiones(numCaracteres) & vbCrLf
             Dim fecha As String = DateTime.Now.ToShortDateString
             Dim hora As String = Format(DateTime.Now, "HH:mm")
             ' Right-aligns the time so date and time fill the width. Example: width 32 and a
@@ -247,29 +246,28 @@ Partial Public Class Imprimir
             While hora.Length < numCaracteres - fecha.Length
                 hora = " " & hora
             End While
-            puntoInicio = puntoInicio & fecha & hora & vbCrLf
+            texto = texto & fecha & hora & vbCrLf
         Else
 
             'FORMA DE PAGO
-            puntoInicio = puntoInicio & AddTextoOnOff(formaPagoCabecera & formaPago, numCaracteres, False, HorizontalAlignment.Center)
+            texto = texto & AddTextoOnOff(formaPagoCabecera & formaPago, numCaracteres, False, HorizontalAlignment.Center)
             'IMPUESTOS INCLUIDOS
-            puntoInicio = puntoInicio & AddTextoOnOff(ImpuestoMsg, numCaracteres, False, HorizontalAlignment.Center)
+            texto = texto & AddTextoOnOff(ImpuestoMsg, numCaracteres, False, HorizontalAlignment.Center)
             'RAZON SOCIAL
-            puntoInicio = puntoInicio & AddTextoOnOff(razonFinal, numCaracteres, False, HorizontalAlignment.Center)
+            texto = texto & AddTextoOnOff(razonFinal, numCaracteres, False, HorizontalAlignment.Center)
             'separador 
-            puntoInicio = puntoInicio & " " & vbCrLf
+            texto = texto & " " & vbCrLf
             'comentario
             lineaTot = CortarTextoLargo(numCaracteres, comentarioFinal)
-            puntoInicio = puntoInicio & AddTextoOnOff(lineaTot, numCaracteres, False, HorizontalAlignment.Left)
+            texto = texto & AddTextoOnOff(lineaTot, numCaracteres, False, HorizontalAlignment.Left)
         End If
 
         ' Blank lines to feed paper after the text; zero or negative adds none.
-        Dim l As Integer = finTicket
-        For n As Integer = 1 To l
+        For n As Integer = 1 To finTicket
             'separador 
-            puntoInicio = puntoInicio & vbCrLf
+            texto = texto & vbCrLf
         Next
-        Return puntoInicio
+        Return texto
     End Function
 
     ''' <summary>
@@ -277,7 +275,7 @@ Partial Public Class Imprimir
     ''' leaves one column spare.
     ''' </summary>
     Private Function LineaDetallesEnvioAcocina(ByVal variasLineas As Boolean, ByVal numcaracteres As Integer, ByVal unidades As String, ByVal nombre As String) As String
-        Dim supuesto As String = ""
+        Dim resultado As String = ""
         'añadir desde derecha hasta izq. unidades 
         While Len(unidades) < 1
             unidades = unidades & " "
@@ -297,7 +295,7 @@ Partial Public Class Imprimir
 
                     If (l = 0) Then
                         'Primera linea
-                        supuesto = supuesto & unidades & linea & vbCrLf
+                        resultado = resultado & unidades & linea & vbCrLf
                         'Realiza las siguientes acciones si solo hay una linea
                         'la ultima
                         If (l = vargumentos.Length - 1) Then
@@ -305,21 +303,21 @@ Partial Public Class Imprimir
                             While linea.Length < espacios
                                 linea = linea & " "
                             End While
-                            supuesto = supuesto & "   " & linea
+                            resultado = resultado & "   " & linea
                         End If
 
                         'primera indentado
                     Else
                         'últimas lineas
                         If linea.Length > espacios Then
-                            supuesto = supuesto & "   " & linea & vbCrLf
+                            resultado = resultado & "   " & linea & vbCrLf
                             'ultima linea
                             If (l = vargumentos.Length - 1) Then
                                 linea = ""
                                 While linea.Length < espacios
                                     linea = linea & " "
                                 End While
-                                supuesto = supuesto & "   " & linea
+                                resultado = resultado & "   " & linea
                             End If
                         Else
                             'ultima linea
@@ -327,7 +325,7 @@ Partial Public Class Imprimir
                                 linea = linea & " "
                             End While
                             'ultima indentada
-                            supuesto = supuesto & "   " & linea
+                            resultado = resultado & "   " & linea
 
                         End If
                     End If
@@ -336,16 +334,16 @@ Partial Public Class Imprimir
                 ' The name is cut one short and ends in a space, so the line is numcaracteres - 1
                 ' wide.
                 nombre = Mid(nombre, 1, espacios - 1) & " "
-                supuesto = unidades & nombre
+                resultado = unidades & nombre
             End If
         Else ' si hace falta añadir espacios
             While Len(nombre) < espacios ' añadir espacios de haber: tamañoLinea - oportos 
                 nombre = nombre & " "
             End While
-            supuesto = unidades & nombre
+            resultado = unidades & nombre
         End If
 
-        Return supuesto
+        Return resultado
     End Function
 
     ''' <summary>
@@ -353,7 +351,7 @@ Partial Public Class Imprimir
     ''' before the total, counted by the +1 below.
     ''' </summary>
     Private Function LineaDetallesNuevo(ByVal variasLineas As Boolean, ByVal numcaracteres As Integer, ByVal unidades As String, ByVal nombre As String, ByVal precioUnit As String, ByVal total As String, ByVal mostrarPunit As Boolean) As String
-        Dim supuesto As String = ""
+        Dim resultado As String = ""
         'añadir desde derecha hasta izq. el precio y el total según el max estimado
         While Len(total) < 7
             total = " " & total
@@ -385,7 +383,7 @@ Partial Public Class Imprimir
                     Dim linea As String = vargumentos(l).Replace(vbLf, "")
 
                     If (l = 0) Then 'Primera linea
-                        supuesto = supuesto & unidades & linea & vbCrLf
+                        resultado = resultado & unidades & linea & vbCrLf
                         If (l = vargumentos.Length - 1) Then
                             'Realiza las siguientes acciones si solo hay una linea
                             'la ultima
@@ -393,20 +391,20 @@ Partial Public Class Imprimir
                             While linea.Length < espacios
                                 linea = linea & " "
                             End While
-                            supuesto = supuesto & "   " & linea & precioUnit & total
+                            resultado = resultado & "   " & linea & precioUnit & total
                         End If
                         'primera indentado
                     Else
                         'últimas lineas
                         If linea.Length > espacios Then
-                            supuesto = supuesto & "   " & linea & vbCrLf
+                            resultado = resultado & "   " & linea & vbCrLf
                             'ultima linea
                             If (l = vargumentos.Length - 1) Then
                                 linea = ""
                                 While linea.Length < espacios
                                     linea = linea & " "
                                 End While
-                                supuesto = supuesto & "   " & linea & precioUnit & total
+                                resultado = resultado & "   " & linea & precioUnit & total
                             End If
                         Else
                             'ultima linea
@@ -414,7 +412,7 @@ Partial Public Class Imprimir
                                 linea = linea & " "
                             End While
                             'ultima indentada
-                            supuesto = supuesto & "   " & linea & precioUnit & total
+                            resultado = resultado & "   " & linea & precioUnit & total
                         End If
                     End If
                 Next
@@ -422,16 +420,16 @@ Partial Public Class Imprimir
                 ' The name is cut one short and ends in a space, and the space before the total
                 ' fills the +1 reserved above.
                 nombre = Mid(nombre, 1, espacios - 1) & " "
-                supuesto = unidades & nombre & precioUnit & " " & total
+                resultado = unidades & nombre & precioUnit & " " & total
             End If
         Else ' si hace falta añadir espacios
             While Len(nombre) < espacios 'añadir espacios de haber: tamañoLinea - oportos 
                 nombre = nombre & " "
             End While
-            supuesto = unidades & nombre & precioUnit & " " & total
+            resultado = unidades & nombre & precioUnit & " " & total
         End If
 
-        Return supuesto
+        Return resultado
 
     End Function
 
@@ -440,7 +438,7 @@ Partial Public Class Imprimir
     ''' decimals), name fills the rest or is cut or wrapped.
     ''' </summary>
     Private Function LineaDetalles(ByVal variasLineas As Boolean, ByVal numcaracteres As Integer, ByVal unidades As String, ByVal nombre As String, ByVal precioUnit As String, ByVal total As String, ByVal mostrarPunit As Boolean) As String
-        Dim supuesto As String = ""
+        Dim resultado As String = ""
         'tamaño minimo para que Ej: 2.888,00 imprima bien
         Dim tamMinTotal As Integer = 12
         'El Total sin decimales tiene 8 caracteres, + '.' de miles en impresión.
@@ -480,7 +478,7 @@ Partial Public Class Imprimir
                     ' three spaces. With a single piece the prices go on an extra line of spaces.
                     If (l = 0) Then
                         'Primera linea
-                        supuesto = supuesto & unidades & linea & vbCrLf
+                        resultado = resultado & unidades & linea & vbCrLf
                         'Realiza las siguientes acciones si solo hay una linea
                         'la ultima
                         If (l = vargumentos.Length - 1) Then
@@ -488,21 +486,21 @@ Partial Public Class Imprimir
                             While linea.Length < espacios
                                 linea = linea & " "
                             End While
-                            supuesto = supuesto & "   " & linea & precioUnit & total
+                            resultado = resultado & "   " & linea & precioUnit & total
                         End If
 
                         'primera indentado
                     Else
                         'últimas lineas
                         If linea.Length > espacios Then
-                            supuesto = supuesto & "   " & linea & vbCrLf
+                            resultado = resultado & "   " & linea & vbCrLf
                             'ultima linea
                             If (l = vargumentos.Length - 1) Then
                                 linea = ""
                                 While linea.Length < espacios
                                     linea = linea & " "
                                 End While
-                                supuesto = supuesto & "   " & linea & precioUnit & total
+                                resultado = resultado & "   " & linea & precioUnit & total
                             End If
                         Else
                             'ultima linea
@@ -510,7 +508,7 @@ Partial Public Class Imprimir
                                 linea = linea & " "
                             End While
                             'ultima indentada
-                            supuesto = supuesto & "   " & linea & precioUnit & total
+                            resultado = resultado & "   " & linea & precioUnit & total
                         End If
                     End If
                 Next
@@ -519,16 +517,16 @@ Partial Public Class Imprimir
                 ' field exceeds its minimum width. Padding only lengthens, so longer amounts widen
                 ' the line.
                 nombre = Mid(nombre, 1, espacios)
-                supuesto = unidades & nombre & precioUnit & total
+                resultado = unidades & nombre & precioUnit & total
             End If
         Else ' si hace falta añadir espacios
             While nombre.Length < espacios
                 nombre = nombre & " "
             End While
-            supuesto = unidades & nombre & precioUnit & total
+            resultado = unidades & nombre & precioUnit & total
         End If
 
-        Return supuesto
+        Return resultado
     End Function
 
     ''' <summary>

@@ -24,11 +24,9 @@ Partial Public Class Imprimir
         ' Sizes are stored in tenths of a point: a stored 92 gives 9.2.
         tamLetraTicket = Convert.ToSingle(obtenerTamLetraTitulo())
         tamLetraTicket = tamLetraTicket / 10
-        tamLetraTicket = Convert.ToSingle(tamLetraTicket)
 
         tamLetraTicketCuerpo = Convert.ToSingle(obtenerTamLetraCuerpo())
         tamLetraTicketCuerpo = tamLetraTicketCuerpo / 10
-        tamLetraTicketCuerpo = Convert.ToSingle(tamLetraTicketCuerpo)
 
         Dim prFont As New Font(tipoLetraTicket, tamLetraTicket)
         Dim prFontCuerpo As New Font(tipoLetraTicket, tamLetraTicketCuerpo)
@@ -60,7 +58,7 @@ Partial Public Class Imprimir
         End If
 
 
-        Dim nroVenta As String = ""
+        Dim texto As String = ""
         Dim linea As String = ""
 
         Dim reader As OleDb.OleDbDataReader = bd.ConsultaBD("select * from confticket")
@@ -124,13 +122,6 @@ Partial Public Class Imprimir
             ' This date is printed when no sale row is found.
             Dim fechaTicket As String = System.DateTime.Now.ToString("dd/MM/yyyy HH:mm")
             Dim vendedor As String = "Xxxxxx Xxxxxx"
-            Dim cliente As String = "Xxxxxx Xxxxx Xxxxxxxx"
-            Dim nif As String = "XNNNNNNNNN"
-            Dim cp As String = "NNNNNNNNN"
-            Dim direccion As String = "Xxxxxxxxxxxxx XXX XX XXXXXXXXXXXXXXXX"
-            Dim poblacion As String = "Xxx Xxxxxx xx xxx Xxxxxxxx"
-            Dim reimpresion As Boolean = False
-            Dim tNegrita As Boolean = False
             Dim nomZona As String = ""
             Dim nomMesa As String = ""
 
@@ -267,10 +258,9 @@ Partial Public Class Imprimir
         Dim comentarioFinal As String = ""
         Dim lineasFinTicket As Integer = 0
         Dim ponerCodBarrasDelante As Boolean = False
-        Dim reimpresionLineaFinal As Boolean = False
+        Dim variasLineas As Boolean = False
 
         PrecioUnit = False
-        Dim decimalesTicket As Integer = 2
 
         ' confticket is read a second time for the flags and captions used by the lines and totals
         ' sections.
@@ -298,7 +288,7 @@ Partial Public Class Imprimir
             lineasFinTicket = readerP("lineasfinTicket")
             ' The column header uses the same layout call as the item lines so the captions line
             ' up with the columns.
-            linea = LineaDetallesNuevo(reimpresionLineaFinal, numCaracteresPD, readerP("unidades"), " " & readerP("descripcion"), readerP("PUnitario"), readerP("total"), PrecioUnit)
+            linea = LineaDetallesNuevo(variasLineas, numCaracteresPD, readerP("unidades"), " " & readerP("descripcion"), readerP("PUnitario"), readerP("total"), PrecioUnit)
             lineaEnHoja = lineaEnHoja + incEnter
             e.Graphics.DrawString(linea, prFontCuerpoBold, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
             lineaEnHoja = lineaEnHoja + incEnter
@@ -339,7 +329,7 @@ Partial Public Class Imprimir
                     Dim codBarras As String = ObtenerCodBarras(reader("codigo"))
                     producto = IIf(codBarras.Length > 0, codBarras & " - ", "") & producto
                 End If
-                linea = LineaDetallesNuevo(reimpresionLineaFinal, numCaracteresPD, reader("cantidad"), producto, FormatNumber((punit), numDecimales), FormatNumber(precio, numDecimales), PrecioUnit)
+                linea = LineaDetallesNuevo(variasLineas, numCaracteresPD, reader("cantidad"), producto, FormatNumber((punit), numDecimales), FormatNumber(precio, numDecimales), PrecioUnit)
                 posEnHoja = 0
                 lineaEnHoja = lineaEnHoja + incEnter
                 e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
@@ -391,7 +381,7 @@ Partial Public Class Imprimir
             End If
 
 
-            linea = LineaDetalles(reimpresionLineaFinal, numCaracteresPD, "88", producto, "8.888,88", "88.888,88", PrecioUnit) & vbCrLf
+            linea = LineaDetalles(variasLineas, numCaracteresPD, "88", producto, "8.888,88", "88.888,88", PrecioUnit) & vbCrLf
 
             lineaEnHoja = lineaEnHoja + incEnter
             e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
@@ -449,8 +439,8 @@ Partial Public Class Imprimir
         ' The totals block prints subtotal, discount, surcharge, tip, tax and final total in that
         ' order; any discount, surcharge, tip or added tax turns on the subtotal line.
         If utilizaSubtotal Then
-            nroVenta = LineaTotales(total, "SubTotal")
-            linea = TextoDerecha(nroVenta, numCaracteresPD)
+            texto = LineaTotales(total, "SubTotal")
+            linea = TextoDerecha(texto, numCaracteresPD)
             lineaEnHoja = lineaEnHoja + incEnter
             e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
         End If
@@ -458,37 +448,37 @@ Partial Public Class Imprimir
 
         If descuento.Length > 0 Then
             ' The discount text is negated, so it prints as a negative amount.
-            nroVenta = LineaTotales(-descuento, "Descuento")
-            linea = TextoDerecha(nroVenta, numCaracteresPD)
+            texto = LineaTotales(-descuento, "Descuento")
+            linea = TextoDerecha(texto, numCaracteresPD)
             lineaEnHoja = lineaEnHoja + incEnter
             e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
         End If
         If recargo.Length > 0 Then
-            nroVenta = LineaTotales(recargo, "Recargo")
-            linea = TextoDerecha(nroVenta, numCaracteresPD)
+            texto = LineaTotales(recargo, "Recargo")
+            linea = TextoDerecha(texto, numCaracteresPD)
             lineaEnHoja = lineaEnHoja + incEnter
             e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
         End If
 
         ' se añade la linea de recargo propina
         If recargoPropina > 0 Then
-            nroVenta = LineaTotales(FormatNumber(recargoPropina, numDecimales), conceptoReca)
-            linea = TextoDerecha(nroVenta, numCaracteresPD)
+            texto = LineaTotales(FormatNumber(recargoPropina, numDecimales), conceptoReca)
+            linea = TextoDerecha(texto, numCaracteresPD)
             lineaEnHoja = lineaEnHoja + incEnter
             e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
         End If
 
         ' The tax line appears only when tax was added on top of the prices.
         If utilizaSubtotal And sinImpuestos = False Then
-            nroVenta = LineaTotales(FormatNumber(impuesto, numDecimales), "Impuesto")
-            linea = TextoDerecha(nroVenta, numCaracteresPD)
+            texto = LineaTotales(FormatNumber(impuesto, numDecimales), "Impuesto")
+            linea = TextoDerecha(texto, numCaracteresPD)
             lineaEnHoja = lineaEnHoja + incEnter
             e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
         End If
 
         ' línea final de totales
-        nroVenta = LineaTotales(totalDetalle, totalFinal)
-        linea = TextoDerecha(nroVenta, numCaracteresPD)
+        texto = LineaTotales(totalDetalle, totalFinal)
+        linea = TextoDerecha(texto, numCaracteresPD)
         lineaEnHoja = lineaEnHoja + incEnter
         e.Graphics.DrawString(linea, prFontCuerpoBold, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
 
@@ -498,8 +488,8 @@ Partial Public Class Imprimir
             If PonerLineaPropina() Then
                 ' se añade la linea propina para firmar
                 lineaEnHoja = lineaEnHoja + incEnter
-                nroVenta = LineaTotales("______", "Propina")
-                linea = TextoDerecha(nroVenta, numCaracteresPD)
+                texto = LineaTotales("______", "Propina")
+                linea = TextoDerecha(texto, numCaracteresPD)
                 lineaEnHoja = lineaEnHoja + incEnter
                 e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
             End If
@@ -514,9 +504,9 @@ Partial Public Class Imprimir
             ' decimals, so "1.234,50" becomes "1234.50".
             total_ = Replace(total_, ".", "")
             total_ = Replace(total_, ",", ".")
-            nroVenta = EnLetras(total_, nomMoneda)
-            nroVenta = CortarTextoLargo(numCaracteresPD, nroVenta)
-            linea = AddTextoOnOff(nroVenta, numCaracteresPD, False, HorizontalAlignment.Left)
+            texto = EnLetras(total_, nomMoneda)
+            texto = CortarTextoLargo(numCaracteresPD, texto)
+            linea = AddTextoOnOff(texto, numCaracteresPD, False, HorizontalAlignment.Left)
             lineaEnHoja = lineaEnHoja + incEnter
             e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja)
         End If
@@ -613,14 +603,14 @@ Partial Public Class Imprimir
                 e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja, formato)
             End If
 
-            nroVenta = CortarTextoLargo(numCaracteresPD, comentarioFinal)
-            linea = AddTextoOnOffNuevo(nroVenta)
+            texto = CortarTextoLargo(numCaracteresPD, comentarioFinal)
+            linea = AddTextoOnOffNuevo(texto)
             If linea.Length > 0 Then
                 lineaEnHoja = lineaEnHoja + incEnter
                 e.Graphics.DrawString(linea, prFontCuerpo, System.Drawing.Brushes.Black, posEnHoja, lineaEnHoja, formato)
                 ' The closing comment may be wrapped into several lines; lineaEnHoja moves down
                 ' once per line so anything printed after it starts below the whole block.
-                Dim Lineas() As String = nroVenta.Split(Chr(13))
+                Dim Lineas() As String = texto.Split(Chr(13))
                 For Each Linea1 As String In Lineas
                     lineaEnHoja = lineaEnHoja + incEnter
                 Next

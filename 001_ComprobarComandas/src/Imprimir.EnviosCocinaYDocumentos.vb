@@ -63,20 +63,20 @@ Partial Public Class Imprimir
                 End If
                 Dim observacion As String = ""
                 Dim Rs1 As OleDbDataReader
-                Dim imp As Integer = 1
+                Dim idEnvio As Integer = 1
                 ' A new send gets a fresh id from obtenerIdEnvioCocina. A reprint reuses indicePD
                 ' and first draws a "Reimpresion" title. That pushes the next title down by 16 +
                 ' 14 = 30.
                 If EsReimpresionPD = False Then
-                    imp = obtenerIdEnvioCocina(CLng(NumVentaPD))
+                    idEnvio = obtenerIdEnvioCocina(CLng(NumVentaPD))
                 Else  'Si es reimpresion el indice nos lo pasa la funcion y no lo averiguamos
                     str = "Reimpresion"
                     e.Graphics.DrawString(str, fontTitNegrita, Brushes.Black, lineaX, lineaY)
-                    imp = indicePD
+                    idEnvio = indicePD
                     lineaY = tamLetraTitulo + sumaLinea
                 End If
 
-                str = "Envio-" & imp & "- " & nomZonaPD
+                str = "Envio-" & idEnvio & "- " & nomZonaPD
                 e.Graphics.DrawString(str, fontTitNegrita, Brushes.Black, lineaX, lineaY)
                 Dim ahora As String = DateTime.Now.ToString("dd/MM/yyyy HH:mm")
                 Dim numPedido As String = "Nro. Pedido:"
@@ -140,10 +140,9 @@ Partial Public Class Imprimir
                 Dim comentarioFinal As String = ""
                 Dim lineasfinTicket As Integer = 0
 
-                Dim espacioRef As Boolean = False
-                Dim abonoDetalle As Boolean = False
+                Dim ponerCodBarrasDelante As Boolean = False
+                Dim variasLineas As Boolean = False
                 PrecioUnit = False
-                Dim negritaDetalle As Integer = 2
 
                 Dim RsConf As OleDbDataReader = bd.ConsultaBD("select * from confticket")
                 If RsConf.Read = True Then
@@ -180,7 +179,7 @@ Partial Public Class Imprimir
                 Dim campos As String = ""
                 ' Pipe-separated name=value pairs in the form Insert_BD_Local expects. A value
                 ' containing "|" or "=" would break this format.
-                campos = "idEnvio=" & imp & "|"
+                campos = "idEnvio=" & idEnvio & "|"
                 campos = campos & "numpedido=" & NumVentaPD & "|"
                 campos = campos & "nombre=" & nomEmpleadoPD & "|"
                 campos = campos & "hora=" & DateTime.Now.ToShortTimeString & "|"
@@ -194,15 +193,8 @@ Partial Public Class Imprimir
                 ' send id imp. A reprint keeps the send it reprints.
                 If EsReimpresionPD = False Then bd.Insert_BD_Local("cabecera_envios_cocina", campos, "", False, "")
 
-                Dim envio As Integer
-
-                Dim PUM As String = "88.888,88"
-                Dim IMPORTE As String = "888,88"
-                Dim CANT As String = ""
-                Dim TOTimpreso As String = "88.888,88"
                 Dim formaPagoVenta As String = "Xxxxxxx"
 
-                Dim observaciones As String = ""
                 ' NumVentaPD is a string, so VB converts it to a number for this comparison. With
                 ' -1, a fixed text line is drawn through LineaDetalles instead of the sale's
                 ' items, and no item is marked as served.
@@ -233,9 +225,9 @@ Partial Public Class Imprimir
                                 bd.GrabacionBD("update detalle_factura_temp set servido=" & Rs1("cantidad") & " where num_factura = " & NumVentaPD & " and codigo='" & Rs1("codigo").ToString().Replace("'", "''") & "'")
                                 ' The zone is stored by name, not code. ReimpresionEnvioCocina reads
                                 ' these lines back by filtering on that name.
-                                bd.GrabacionBD("insert into detalle_envios_cocina (idenvio, numPedido, producto, zonaimpresion, cantidad) values (" & imp & "," & NumVentaPD & ",'" & desProd.Replace("'", "''") & "','" & Replace(nomZonaPD, "'", "''") & "'," & totalimprimir & ")")
+                                bd.GrabacionBD("insert into detalle_envios_cocina (idenvio, numPedido, producto, zonaimpresion, cantidad) values (" & idEnvio & "," & NumVentaPD & ",'" & desProd.Replace("'", "''") & "','" & Replace(nomZonaPD, "'", "''") & "'," & totalimprimir & ")")
                             End If
-                            str = LineaDetallesEnvioAcocina(abonoDetalle, numCaracteresPD, totalimprimir, " " & desProd)
+                            str = LineaDetallesEnvioAcocina(variasLineas, numCaracteresPD, totalimprimir, " " & desProd)
                             lineaY = lineaY + sumaLinea
                             e.Graphics.DrawString(str, fontDetNegrita, Brushes.Black, lineaX, lineaY)
                         End If
@@ -246,11 +238,11 @@ Partial Public Class Imprimir
 
                 Else ' Una vez añadido el imprimir al final del detalle debemso imprimir el total
                     ' IMPRIMIR TOTALES DEL PLETER
-                    Dim toi As String = "Xxxxxxx Yxxxxxxxxxxxxxxxxxxx Xxxxxxxxxxxxx Xxxxxxxxxxxxxxxxxxx"
-                    If espacioRef = True Then
-                        toi = "12345678912 - Xxxxxxx Yxxxxxxxxxxxxxxxxxxx Xxxxxxxxxxxxx Xxxxxxxxxxxxxxxxxxx"
+                    Dim descripcion As String = "Xxxxxxx Yxxxxxxxxxxxxxxxxxxx Xxxxxxxxxxxxx Xxxxxxxxxxxxxxxxxxx"
+                    If ponerCodBarrasDelante = True Then
+                        descripcion = "12345678912 - Xxxxxxx Yxxxxxxxxxxxxxxxxxxx Xxxxxxxxxxxxx Xxxxxxxxxxxxxxxxxxx"
                     End If
-                    str = LineaDetalles(abonoDetalle, numCaracteresPD, "88", toi, "8.888,88", "88.888,88", PrecioUnit) & vbCrLf
+                    str = LineaDetalles(variasLineas, numCaracteresPD, "88", descripcion, "8.888,88", "88.888,88", PrecioUnit) & vbCrLf
                     lineaY = lineaY + sumaLinea
                     e.Graphics.DrawString(str, fontDetNegrita, Brushes.Black, lineaX, lineaY)
 
@@ -284,14 +276,12 @@ Partial Public Class Imprimir
                             indiceObserv2 = InStr(observ, "]")
                             resto = Mid(observ, InStrRev(observ, "]", -1) + 1)
                             observ = If(indiceObserv > 0 And indiceObserv2 > indiceObserv, Mid(observ, indiceObserv + 1, indiceObserv2 - indiceObserv - 1), "")
-                            observ = observ
                         Else 'Imprimimos lo que se puso para producció
                             ' Other zones take the text after the last "]". For "[a]b c", that
                             ' bracket is at 3, so Mid(s, 4, 3) gives "b c". With no "]", InStrRev
                             ' returns 0 and the whole text is kept.
                             indiceObserv = InStrRev(observ, "]", -1) 'buscamos el corchete ] empezando por el final
                             observ = Mid(observ, indiceObserv + 1, Len(observ) - indiceObserv)
-                            observ = observ
                         End If
 
                         observacion = observ
@@ -311,8 +301,7 @@ Partial Public Class Imprimir
                 End If
                 Rs1.Close()
 
-                envio = lineasfinTicket
-                For i As Integer = 1 To envio
+                For i As Integer = 1 To lineasfinTicket
                     str = str & vbCrLf
                 Next
                 fontTit.Dispose()
@@ -340,11 +329,9 @@ Partial Public Class Imprimir
         ' Font sizes are stored multiplied by ten. For example, 90 becomes 9.
         tamLetraTitulo = Convert.ToSingle(obtenerTamLetraTitulo)
         tamLetraTitulo = tamLetraTitulo / 10
-        tamLetraTitulo = Convert.ToSingle(tamLetraTitulo)
 
         tamLetraCuerpo = Convert.ToSingle(obtenerTamLetraCuerpo)
         tamLetraCuerpo = tamLetraCuerpo / 10
-        tamLetraCuerpo = Convert.ToSingle(tamLetraCuerpo)
 
         ' Same width reduction as the page handler. Here it acts on the parameter copy, so
         ' repeated reprints do not accumulate the reduction.

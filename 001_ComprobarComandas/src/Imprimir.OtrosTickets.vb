@@ -173,18 +173,18 @@ Partial Public Class Imprimir
         'En ese caso no apareceran importes
         queryLineas = "SELECT tipoimpuesto, Sum(impuesto) as val_impuesto, sum(precio) as total  From Detalle_Albaran where Detalle_Albaran.num_factura = " & numVenta & " group by tipoimpuesto order by tipoimpuesto"
         lector = bd.ConsultaBD(queryLineas)
-        Dim Base As Double
+        Dim valImpuesto As Double
         While lector.Read()
-            Base = lector.Item("val_impuesto")
+            valImpuesto = lector.Item("val_impuesto")
             ' Truncate rather than round to two decimals. For example, 12.349 becomes 12.34, and
             ' -1.239 becomes -1.23 because truncation goes toward zero.
-            Base = Math.Truncate(100 * Base) / 100
-            Dim valImp As Double = lector.Item("total") - Base
-            valImp = Math.Truncate(100 * valImp) / 100
+            valImpuesto = Math.Truncate(100 * valImpuesto) / 100
+            Dim valBase As Double = lector.Item("total") - valImpuesto
+            valBase = Math.Truncate(100 * valBase) / 100
             ' base is passed as "", so that column is only padding and the amount sits in the
             ' right-hand column. The trimming in LineaDesglosesImpuestos can then absorb the
             ' overflow from those spaces.
-            desgloseImpuestos &= LineaDesglosesImpuestos(ObtenerNombreImpuesto() & " " & lector.Item("tipoimpuesto") & " %", "", FormatNumber(Base, numDecimales), numCaracteres) & vbCrLf
+            desgloseImpuestos &= LineaDesglosesImpuestos(ObtenerNombreImpuesto() & " " & lector.Item("tipoimpuesto") & " %", "", FormatNumber(valImpuesto, numDecimales), numCaracteres) & vbCrLf
         End While
         texto &= desgloseImpuestos
 
@@ -371,13 +371,13 @@ Partial Public Class Imprimir
         Dim bonitaesquina As String = "*************************"
         cabecera &= TextoCentro(bonitaesquina, numCaracteres) & vbCrLf
         cabecera &= TextoCentro("*                       *", numCaracteres) & vbCrLf
-        Dim txtrecargo As String = descuento
+        Dim txtDescuento As String = descuento
         ' The amount is centered in 23 characters and wrapped in two asterisks, giving 25
         ' characters, the same length as bonitaesquina. The literal "*   *" lines must keep that
         ' same length for the box edges to line up.
-        txtrecargo = TextoCentro(txtrecargo, bonitaesquina.Length - 2)
-        txtrecargo = "*" & txtrecargo & "*"
-        cabecera &= TextoCentro(txtrecargo, numCaracteres) & vbCrLf
+        txtDescuento = TextoCentro(txtDescuento, bonitaesquina.Length - 2)
+        txtDescuento = "*" & txtDescuento & "*"
+        cabecera &= TextoCentro(txtDescuento, numCaracteres) & vbCrLf
         cabecera &= TextoCentro("*                       *", numCaracteres) & vbCrLf
         cabecera &= TextoCentro(bonitaesquina, numCaracteres) & vbCrLf
         cabecera &= TextoCentro("Codigo: " & numvale, numCaracteres) & vbCrLf

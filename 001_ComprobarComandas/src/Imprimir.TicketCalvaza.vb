@@ -15,10 +15,8 @@ Partial Public Class Imprimir
         tamLetraTitulo = Convert.ToSingle(obtenerTamLetraTitulo())
         ' Font sizes are stored in tenths, so a stored 72 gives 7.2.
         tamLetraTitulo /= 10
-        tamLetraTitulo = Convert.ToSingle(tamLetraTitulo)
         tamLetraCuerpo = Convert.ToSingle(obtenerTamLetraCuerpo())
         tamLetraCuerpo /= 10
-        tamLetraCuerpo = Convert.ToSingle(tamLetraCuerpo)
         If (tipoLetra = "Consolas") Then
             ' The usable width drops by one column for Consolas and by three for any other font.
             ' For example 42 becomes 41 or 39. Every later width, including the 32-column test for
@@ -322,7 +320,7 @@ Partial Public Class Imprimir
                     Dim codbarras As String = ObtenerCodBarras(rs.Item("codigo"))
                     descrip = IIf(codbarras.Length > 0, codbarras & " - ", "") & descrip
                 End If
-                texto = LineaDetallesNuevo(variasLineas, numCaracteres, rs.Item("cantidad"), descrip, FormatNumber(preciounitario, numdecimales).ToString, FormatNumber(precio, numdecimales), PrecioUnit)
+                texto = LineaDetallesNuevo(variasLineas, numCaracteres, rs.Item("cantidad"), descrip, FormatNumber(preciounitario, numdecimales), FormatNumber(precio, numdecimales), PrecioUnit)
                 impre.IrTabs(1)
                 impre.EscribirLetras(texto)
                 impre.EscribirLinea("")
@@ -333,18 +331,18 @@ Partial Public Class Imprimir
             'Líneas totales .......
             '
             If rsFactura.Read Then 'Si contiene registro debe ser el que nos buscan.
-                strTotalFinal = FormatNumber(rsFactura.Item("total"), numdecimales).ToString
+                strTotalFinal = FormatNumber(rsFactura.Item("total"), numdecimales)
                 ' Base = total - impuesto. For example 12,10 - 2,10 gives 10,00. For an abono the
                 ' tax is added instead.
-                strTotal = FormatNumber(rsFactura.Item("total") - rsFactura.Item("impuesto"), numdecimales).ToString
+                strTotal = FormatNumber(rsFactura.Item("total") - rsFactura.Item("impuesto"), numdecimales)
                 If LCase(cabecera) = "cabecera_abono" Then
-                    strTotal = FormatNumber(rsFactura.Item("total") + rsFactura.Item("impuesto"), numdecimales).ToString
-                    strTotalFinal = FormatNumber(-rsFactura.Item("total"), numdecimales).ToString
+                    strTotal = FormatNumber(rsFactura.Item("total") + rsFactura.Item("impuesto"), numdecimales)
+                    strTotalFinal = FormatNumber(-rsFactura.Item("total"), numdecimales)
                 End If
-                strImpuesto = FormatNumber(rsFactura.Item("impuesto"), numdecimales).ToString
+                strImpuesto = FormatNumber(rsFactura.Item("impuesto"), numdecimales)
                 ' The discount line appears only when the stored discount is not zero.
                 If rsFactura.Item("descuento") <> 0 Then
-                    strDescuento = FormatNumber(rsFactura.Item("descuento"), numdecimales).ToString
+                    strDescuento = FormatNumber(rsFactura.Item("descuento"), numdecimales)
                 End If
             End If
             rsFactura.Close()
@@ -457,8 +455,8 @@ Partial Public Class Imprimir
                         '
                         ' en diferentes líneas.
                         '
-                        totalFinalTicket = totalFinalTicket & LineaDesglose(numCaracteres, rsImpuestos.Item("tipoimpuesto") & "%", FormatNumber(total, numdecimales).ToString, FormatNumber(impuesto, numdecimales).ToString) & vbCrLf
-                        impre.DetalleImpuestos(rsImpuestos.Item("tipoimpuesto") & "%", FormatNumber(total, numdecimales).ToString, FormatNumber(impuesto, numdecimales).ToString)
+                        totalFinalTicket = totalFinalTicket & LineaDesglose(numCaracteres, rsImpuestos.Item("tipoimpuesto") & "%", FormatNumber(total, numdecimales), FormatNumber(impuesto, numdecimales)) & vbCrLf
+                        impre.DetalleImpuestos(rsImpuestos.Item("tipoimpuesto") & "%", FormatNumber(total, numdecimales), FormatNumber(impuesto, numdecimales))
                     End If
                 End While
                 rsImpuestos.Close()
@@ -520,8 +518,7 @@ Partial Public Class Imprimir
             impre.AlignLeft()
             impre.IrTabs(1)
         End If
-        Dim i As Integer = numlineasFinal
-        For k As Integer = 1 To i
+        For k As Integer = 1 To numlineasFinal
             texto = texto & vbCrLf
         Next
         If ImpCodBarras Then

@@ -91,11 +91,11 @@ Partial Public Class Imprimir
 
     Private Function GenerarLinea(ByVal cadena As String, ByVal numVenta As Long, ByVal numdecimales As Integer, ByVal abono As Boolean, ByVal albaran As Boolean, Optional ByVal Boleta As Boolean = False, Optional ByVal venta_Temporal As Boolean = False) As String
         Dim etiqueta As String = ""
-        Dim finentiqueta As Boolean
+        Dim enEtiqueta As Boolean
 
         Dim encontrado As Boolean = False
 
-        finentiqueta = False
+        enEtiqueta = False
         Dim cadenafinal As String = ""
 
         ' Precedence among the three rewrites: abono replaces the whole line and removes the tag,
@@ -122,7 +122,7 @@ Partial Public Class Imprimir
 
 
             If EsPrincipioEtiqueta(p(a)) = True Then
-                finentiqueta = True
+                enEtiqueta = True
                 etiqueta = p(a)
                 If EsFinEtiqueta(p(a)) = True Then
                     Dim etiquetacadena As String = cObtenerDato(etiqueta, numVenta, numdecimales, abono, albaran, Boleta, "0,00", "0,00", venta_Temporal)
@@ -132,10 +132,10 @@ Partial Public Class Imprimir
                     If (etiqueta = "<Nombre del Cliente>" Or etiqueta = "<CIF del Cliente>") And etiquetacadena.Trim.Length = 0 Then
                         cadenafinal = ""
                     End If
-                    finentiqueta = False
+                    enEtiqueta = False
                 End If
             Else
-                If finentiqueta = True Then
+                If enEtiqueta = True Then
                     etiqueta = etiqueta & " " & p(a)
                     If EsFinEtiqueta(p(a)) = True Then
                         Dim etiquetacadena As String = cObtenerDato(etiqueta, numVenta, numdecimales, abono, albaran, Boleta, "0,00", "0,00", venta_Temporal)
@@ -143,7 +143,7 @@ Partial Public Class Imprimir
                         If (etiqueta = "<Nombre del Cliente>" Or etiqueta = "<CIF del Cliente>") And etiquetacadena.Trim.Length = 0 Then
                             cadenafinal = ""
                         End If
-                        finentiqueta = False
+                        enEtiqueta = False
                     End If
                 Else
                     ' Plain words get a leading space and tag values get none. The single leading
