@@ -75,15 +75,10 @@ Public Class Form1
         Try
 
             Dim objConsulta As OleDbCommand
-            Dim DR As OleDbDataReader
             Dim m_Conexion As OleDbConnection = AbrirConexion()
 
             If m_Conexion.State = ConnectionState.Open Then
-                objConsulta = New OleDbCommand
-                Dim m_SQL As String = ""
-
-                m_SQL = consulta
-                objConsulta = New OleDbCommand(m_SQL, m_Conexion)
+                objConsulta = New OleDbCommand(consulta, m_Conexion)
 
                 If objConsulta.ExecuteNonQuery > 0 Then
                     resultado = True
@@ -123,7 +118,6 @@ Public Class Form1
         Dim resultado As String = ""
 
         If fichero.Exists Then
-            Dim linea As Integer = 1
             Dim sr As StreamReader
             Try
                 sr = New StreamReader(fichero.FullName, _
@@ -174,12 +168,12 @@ Public Class Form1
             On Error Resume Next
 
 
-            Dim dir_info As New List(Of String)
+            Dim ficheros As New List(Of String)
             For Each strFile In My.Computer.FileSystem.GetFiles(ruta, FileIO.SearchOption.SearchTopLevelOnly, "comanda*")
-                dir_info.Add(strFile)
+                ficheros.Add(strFile)
             Next
 
-            For Each Item As String In dir_info
+            For Each Item As String In ficheros
 
                 Dim textoFichero As String = LeerFicheroDesdeLinea(Item)
                 ' Un fichero que no se pudo leer (el movil aun lo escribe) se deja para la siguiente vuelta.
@@ -188,9 +182,9 @@ Public Class Form1
 
                 If textoFichero.Length > 1 Then
 
-                    Dim brokenBody() As String = textoFichero.Split("|"c)
+                    Dim sentencias() As String = textoFichero.Split("|"c)
 
-                    For Each consultaGrabacion As String In brokenBody
+                    For Each consultaGrabacion As String In sentencias
                         If bd.GrabacionBD(consultaGrabacion) < 0 Then conError = True
                     Next
 
@@ -220,7 +214,6 @@ Public Class Form1
     End Function
 
     Sub ObtenerTerminal()
-        Dim dato As String
         Dim consulta As String = "Select * from Opciones where identificador = " & "'" & Replace(disco_num, "'", "''") & "'"
         Dim Datos As OleDb.OleDbDataReader = bd.ConsultaBD(consulta)
         If Datos.Read Then
@@ -421,7 +414,6 @@ Public Class Form1
         Dim Datos As OleDbDataReader
         Dim Datos2 As OleDbDataReader
         Dim numero As Long
-        Dim existeCab As Boolean
 
         'Seleccionamos las cabeceras de la otra tabla
         Datos = bd.ConsultaBD("select * from Cabecera_Factura_Temp_Android Order By Numero")
@@ -653,14 +645,14 @@ Public Class Form1
         End Try
 
     End Sub
-    Private Sub frm_Principal_ResizeBegin(sender As Object,
+    Private Sub Form1_ResizeBegin(sender As Object,
                                           e As EventArgs) Handles Me.ResizeBegin
         ' Almacenamos el tamaño original del formulario.
         anchoOrigen = Me.Width
         altoOrigen = Me.Height
     End Sub
 
-    Private Sub frm_Principal_ResizeEnd(sender As Object,
+    Private Sub Form1_ResizeEnd(sender As Object,
                                         e As EventArgs) Handles Me.ResizeEnd
         ' Creamos dos variables con el ancho y alto actual
         ' del formulario.
@@ -682,7 +674,7 @@ Public Class Form1
         altoOrigen = Me.Height
     End Sub
 
-    Private Sub frm_Principal_Resize(sender As Object,
+    Private Sub Form1_Resize(sender As Object,
                                      e As EventArgs) Handles Me.Resize
 
     End Sub

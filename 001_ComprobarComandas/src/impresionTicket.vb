@@ -192,19 +192,19 @@ Public Class impresionTicket
     ''' szPrinterName is ignored. The bytes go to the handle opened by OpenPrint.
     ''' </summary>
     Function EnviarComando(ByVal szPrinterName As String, ByVal szString As String) As Boolean
-        Dim pos_Renamed As Integer
+        Dim bytesEscritos As Integer
         If PrinterOpen = True Then
 
             Dim nLength As Int32
             Dim pBytes As IntPtr
-            pos_Renamed = 0
+            bytesEscritos = 0
             ' The count is in characters, so it matches the ANSI buffer only when each character
             ' converts to one byte.
             nLength = szString.Length
             '' Convierte el string de la impresora a un puntero no administrado
             pBytes = StringToCoTaskMemAnsi(szString)
             '' Envia los bytes de la impresora en el documento abierto
-            EnviarComando = WritePrinter(hPrinter, pBytes, nLength, pos_Renamed)
+            EnviarComando = WritePrinter(hPrinter, pBytes, nLength, bytesEscritos)
             '' Libera el puntero sin cargar
             FreeCoTaskMem(pBytes)
 
