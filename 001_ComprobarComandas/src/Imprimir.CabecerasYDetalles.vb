@@ -1,6 +1,5 @@
 Imports System.Data.OleDb
 Imports System.Drawing.Printing
-Imports System.IO.Ports
 
 Partial Public Class Imprimir
 

@@ -1,7 +1,3 @@
-Imports System.Runtime.InteropServices
-Imports VB = Microsoft.VisualBasic
-Imports Microsoft.VisualBasic
-Imports System.Data.SqlClient
 Imports System.Drawing.Printing
 
 Partial Public Class Imprimir

@@ -1,6 +1,5 @@
 Imports System.Data.OleDb
 Imports System.Drawing.Printing
-Imports System.Drawing.Imaging
 Partial Public Class Imprimir
     Private Function CrearTotalesTicketCobroDeuda(ByVal numCaracteres As Integer, ByVal numVenta As Integer, ByVal numDecimales As Integer, ByVal deudainicial As String, ByVal deudapagada As String, ByVal pagadohoy As String, ByVal pendienteporpagar As String) As String
         Dim texto As String = ""

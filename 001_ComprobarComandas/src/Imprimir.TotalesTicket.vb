@@ -1,5 +1,4 @@
 Imports System.Drawing.Printing
-Imports Microsoft.VisualBasic.PowerPacks
 
 Partial Public Class Imprimir
 

@@ -4,7 +4,6 @@
 ' (1440 per inch). Text, lines and pages are recorded as they come; EndDoc draws them through a
 ' System.Drawing.Printing.PrintDocument on the printer named DeviceName (StandardPrintController,
 ' no dialog), one print job per document (Mono names every such CUPS job "Untitled").
-' The nested namespace also makes Microsoft.VisualBasic.PowerPacks exist (Imprimir.TotalesTicket.vb imports it).
 
 Imports System.Drawing.Printing
 
