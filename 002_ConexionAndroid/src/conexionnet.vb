@@ -20,10 +20,10 @@ Public Class ConexionNet
 
     ' Devuelve Nothing en caso de no ser posible abrir la conexion
     Public Shared Function AbrirConexion() As ConexionNet
-        Dim sistemaOperativo As String = "hosteleria"
+        Dim tipoPrograma As String = "hosteleria"
         Dim cadenaConexion As String = ""
-        If sistemaOperativo.Length > 0 Then
-            cadenaConexion = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Application.StartupPath & "\" & sistemaOperativo & ".mdb;Jet OLEDB:Database Password=<DB_PASSWORD>;"
+        If tipoPrograma.Length > 0 Then
+            cadenaConexion = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Application.StartupPath & "\" & tipoPrograma & ".mdb;Jet OLEDB:Database Password=<DB_PASSWORD>;"
             Dim conexion As OleDbConnection = New OleDbConnection(cadenaConexion)
             Try
                 conexion.Open()
@@ -37,7 +37,6 @@ Public Class ConexionNet
     End Function
     Public Shared Function AbrirConexionXTipoPrograma(ByVal tipoPrograma As String) As ConexionNet
         Dim cadenaConexion As String = ""
-        Dim programaId As Long = -1
         If tipoPrograma.Length > 0 Then
             cadenaConexion = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Application.StartupPath & "\" & tipoPrograma & ".ACCDB;"
             Dim conexion As OleDbConnection = New OleDbConnection(cadenaConexion)
@@ -585,7 +584,6 @@ Public Class ConexionNet
     End Function
 
     Private Sub GenerarLineaSql(cadena As String, tienda As String)
-        Dim numero As Integer
         Dim directorio As String
         Dim fichero As String
 
@@ -597,7 +595,6 @@ Public Class ConexionNet
 
         ficheroTmp = directorio
 
-        numero = FreeFile()
 
         If tienda = "Servidor" Then
             fichero = Dir(ficheroTmp + "\s_servidor*.sql", FileAttribute.Normal)
