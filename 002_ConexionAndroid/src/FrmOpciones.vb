@@ -223,13 +223,12 @@ Public Class FrmOpciones
         Return ruta
     End Function
     Public Sub crearArchivo(ByVal numDispositivos As Integer)
-        Dim nroDispositivos As Integer = numDispositivos
 
         ' One file is written per device, named migracion1 to migracionN with no extension, in the
         ' Google Drive folder. Each file holds the same script plus a last insert with its own
         ' number; with nro = 3 the files are migracion1, migracion2 and migracion3. A count of
         ' zero writes nothing, and files above the count from an earlier send are left in place.
-        For i = 1 To nroDispositivos
+        For i = 1 To numDispositivos
             Dim archivo As String = rutaGD & "\migracion" & i
             If File.Exists(archivo) Then
                 My.Computer.FileSystem.DeleteFile(archivo)
@@ -299,7 +298,7 @@ Public Class FrmOpciones
 
     Public Sub exportarOpciones()
         Dim consulta As String = "select nombre, direccion, poblacion, provincia, iva, NumDecimales, moneda, email, telefono from Opciones"
-        Dim pais As String = ObTenerPais()
+        Dim pais As String = ObtenerPais()
         Dim dr As OleDb.OleDbDataReader
         dr = bd.ConsultaBD(consulta)
         If dr.Read Then
@@ -349,20 +348,20 @@ Public Class FrmOpciones
                 ' The detail reader is opened while the header reader is still open.
                 dr2 = bd.ConsultaBD(consulta)
                 While dr2.Read
-                    Dim producto As String = CStr(dr2.Item("producto").ToString.Replace("'", "-"))
-                    Dim preciou As String = CStr(dr2.Item("precio").ToString)
+                    Dim producto As String = dr2.Item("producto").ToString.Replace("'", "-")
+                    Dim preciou As String = dr2.Item("precio").ToString
                     If preciou.Contains(",") Then preciou = preciou.Replace(",", ".")
-                    Dim precioUnit As String = CStr(dr2.Item("precio_unit").ToString)
+                    Dim precioUnit As String = dr2.Item("precio_unit").ToString
                     If precioUnit.Contains(",") Then precioUnit = precioUnit.Replace(",", ".")
-                    Dim impuesto As String = CStr(dr2.Item("impuesto").ToString)
+                    Dim impuesto As String = dr2.Item("impuesto").ToString
                     If impuesto.Contains(",") Then impuesto = impuesto.Replace(",", ".")
-                    Dim tipoimpuesto As String = CStr(dr2.Item("Tipoimpuesto").ToString)
+                    Dim tipoimpuesto As String = dr2.Item("Tipoimpuesto").ToString
                     If tipoimpuesto.Contains(",") Then tipoimpuesto = tipoimpuesto.Replace(",", ".")
 
-                    Dim consuktaDetalle As String = "insert into  DetallePedido (codigo ,numpedido, mesa, salon, empleado, nombre, precio, cantidad, estado, precioUnit, impuesto, tipoimpuesto) values " &
+                    Dim consultaDetalle As String = "insert into  DetallePedido (codigo ,numpedido, mesa, salon, empleado, nombre, precio, cantidad, estado, precioUnit, impuesto, tipoimpuesto) values " &
                                                          "(" & dr2.Item("codigo") & "," & dr.Item("numero") & " , '" & dr.Item("mesa") & "', '" & dr.Item("zona_venta") & "', " & "'" & dr.Item("camarero").ToString.Replace("'", "-") & "','" & producto & "', " & preciou & ", '" & dr2.Item("unidades") & "', " & 0 & "," & precioUnit & "," & impuesto & "," & tipoimpuesto & ")|"
 
-                    CadenaAEnviar += consuktaDetalle
+                    CadenaAEnviar += consultaDetalle
                 End While
                 dr2.Close()
             End While
@@ -372,13 +371,13 @@ Public Class FrmOpciones
         End Try
     End Sub
 
-    Public Function ObTenerPais() As String
+    Public Function ObtenerPais() As String
         Dim Pais = ""
         Dim dr As OleDb.OleDbDataReader
         Dim consulta As String = "select nombre from configuracionRegional"
         dr = bd.ConsultaBD(consulta)
         If dr.Read Then
-            Pais = IIf(IsDBNull(dr.Item("nombre")), "", CStr(dr.Item("nombre").ToString.Replace("'", "-")))
+            Pais = IIf(IsDBNull(dr.Item("nombre")), "", dr.Item("nombre").ToString.Replace("'", "-"))
         End If
         dr.Close()
 
@@ -390,9 +389,9 @@ Public Class FrmOpciones
         Dim consulta As String = "select cod, descripcion, posicion from ObsPredefinidas"
         dr = bd.ConsultaBD(consulta)
         While dr.Read
-            Dim cod As String = CStr(dr.Item("cod").ToString)
-            Dim descripcion As String = CStr(dr.Item("descripcion").ToString.Replace("'", "-"))
-            Dim posicion As String = CStr(dr.Item("posicion").ToString)
+            Dim cod As String = dr.Item("cod").ToString
+            Dim descripcion As String = dr.Item("descripcion").ToString.Replace("'", "-")
+            Dim posicion As String = dr.Item("posicion").ToString
 
             Dim consulta2 As String = "insert into ObsPredefinidas (cod, descripcion, posicion) values(" & cod & ",'" & descripcion & "'," & posicion & ")|"
             CadenaAEnviar += consulta2
@@ -408,10 +407,10 @@ Public Class FrmOpciones
         Dim cont As Integer = 1
         While dr.Read
 
-            Dim apellido As String = CStr(dr.Item("apellidos").ToString.Replace("'", "-"))
+            Dim apellido As String = dr.Item("apellidos").ToString.Replace("'", "-")
             If apellido.Length > 0 Then apellido = apellido.Substring(0, 1)
-            Dim codigo As String = CStr(dr.Item("codigo").ToString)
-            Dim nombre As String = CStr(dr.Item("nombre").ToString.Replace("'", "-"))
+            Dim codigo As String = dr.Item("codigo").ToString
+            Dim nombre As String = dr.Item("nombre").ToString.Replace("'", "-")
             Dim password As String = ""
             Dim color As String = ""
             ' Password and color are always sent empty.
@@ -438,10 +437,10 @@ Public Class FrmOpciones
         dr = bd.ConsultaBD(consulta)
         While dr.Read
             Dim mitadColor As String = "01579B"
-            Dim codigo As String = CStr(dr.Item("codigo").ToString)
-            Dim nombre As String = CStr(dr.Item("nombre").ToString.Replace("'", "-"))
+            Dim codigo As String = dr.Item("codigo").ToString
+            Dim nombre As String = dr.Item("nombre").ToString.Replace("'", "-")
             Dim posicion As String = If(IsDBNull(dr.Item("posicion")) Or dr.Item("posicion").ToString = "", "1", dr.Item("posicion").ToString)
-            Dim recargo As String = CStr(dr.Item("recargo").ToString)
+            Dim recargo As String = dr.Item("recargo").ToString
             If recargo.Contains(",") Then recargo = recargo.Replace(",", ".")
             ' Room colors alternate between "#4D01579B" and "#3301579B" in read order.
             If contTipo > 1 Then contTipo = 0
@@ -464,7 +463,7 @@ Public Class FrmOpciones
         While dr.Read
             Dim mitadColor As String = "01579B"
 
-            Dim codigo As String = CStr(dr.Item("codigo").ToString)
+            Dim codigo As String = dr.Item("codigo").ToString
             Dim nombre As String = dr.Item("NumMesa").ToString
             Dim codSalon As String = dr.Item("salon").ToString
 
@@ -490,14 +489,14 @@ Public Class FrmOpciones
 
         dr = bd.ConsultaBD(consulta1)
         While dr.Read
-            Dim codigo As String = CStr(dr.Item("codigo").ToString)
-            Dim nombre As String = CStr(dr.Item("nombre").ToString.Replace("'", "-"))
+            Dim codigo As String = dr.Item("codigo").ToString
+            Dim nombre As String = dr.Item("nombre").ToString.Replace("'", "-")
             Dim mitadColor As String = "01579B"
-            Dim imagen As String = IIf(IsDBNull(dr.Item("imagen")), "SinImagen.png", CStr(dr.Item("imagen").ToString.Replace("'", "-")))
-            Dim orden As String = CStr(dr.Item("orden").ToString)
+            Dim imagen As String = IIf(IsDBNull(dr.Item("imagen")), "SinImagen.png", dr.Item("imagen").ToString.Replace("'", "-"))
+            Dim orden As String = dr.Item("orden").ToString
             Dim menu As String = IIf(dr.Item("menu").ToString = "False", "0", "1")
 
-            Dim precio As String = IIf(IsDBNull(dr.Item("precio")), "0", CStr(dr.Item("precio").ToString))
+            Dim precio As String = IIf(IsDBNull(dr.Item("precio")), "0", dr.Item("precio").ToString)
             If precio.Contains(",") Then precio = precio.Replace(",", ".")
 
             ' Colors cycle through the six entries. The index advances for every family read,

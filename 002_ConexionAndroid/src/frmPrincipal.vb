@@ -174,7 +174,6 @@ Public Class frmPrincipal
                 Dim cmdpro As New OleDb.OleDbCommand
                 Dim rdrpro As OleDb.OleDbDataReader
                 Dim consultapro As String = "select * from comandas where email = ? and campo2 = ? and numerico1=2"
-                Dim filtro As String = ""
                 cmdpro = New OleDb.OleDbCommand(consultapro, _Conex)
                 cmdpro.Parameters.AddWithValue("@email", If(correo, ""))
                 cmdpro.Parameters.AddWithValue("@campo2", If(id, ""))
@@ -253,12 +252,12 @@ Public Class frmPrincipal
     End Function
 
     Private Function obtenerCorreoDispositivo(id As String) As String
-        OBTENERcORREODISPOSITIVO = ""
+        obtenerCorreoDispositivo = ""
         Dim consulta As String = "select email from dispositivosmoviles where idmovil='" & Replace(id, "'", "''") & "'"
         Dim registro As OleDb.OleDbDataReader = Principal.bd.ConsultaBD(consulta)
         If registro.Read() Then
             If (Not IsDBNull(registro("email"))) Then
-                OBTENERcORREODISPOSITIVO = IIf(IsDBNull(registro("email")), "", registro("email"))
+                obtenerCorreoDispositivo = IIf(IsDBNull(registro("email")), "", registro("email"))
                 existeEnDisp = True
             End If
 
@@ -344,7 +343,7 @@ Public Class frmPrincipal
     Sub exportarOpciones()
         Dim miconsulta As String = "select nombre, direccion, poblacion, provincia, iva," &
             " NumDecimales, moneda, email, telefono from Opciones"
-        Dim pais As String = ObTenerPais()
+        Dim pais As String = ObtenerPais()
         Dim reg As OleDb.OleDbDataReader = Principal.bd.ConsultaBD(miconsulta)
         If reg.Read() Then
             Dim nombre As String = reg("nombre").ToString.Replace("'", "-")
@@ -414,12 +413,12 @@ Public Class frmPrincipal
         End Try
     End Sub
 
-    Function ObTenerPais() As String
-        ObTenerPais = ""
+    Function ObtenerPais() As String
+        ObtenerPais = ""
         Dim miconsulta As String = "select nombre from configuracionRegional"
         Dim reg As OleDb.OleDbDataReader = Principal.bd.ConsultaBD(miconsulta)
         If reg.Read() Then
-            ObTenerPais = IIf(IsDBNull(reg("nombre")), "", reg("nombre").ToString.Replace("'", "-"))
+            ObtenerPais = IIf(IsDBNull(reg("nombre")), "", reg("nombre").ToString.Replace("'", "-"))
         End If
         reg.Close()
     End Function
@@ -677,7 +676,6 @@ Public Class frmPrincipal
         Dim fichero As IO.FileInfo = New IO.FileInfo(nombreFichero)
         Dim texto = ""
         If fichero.Exists Then
-            Dim nl As Integer = 1
             Dim sr As IO.StreamReader
             Try
                 sr = New IO.StreamReader(fichero.FullName, System.Text.Encoding.UTF8)
@@ -754,11 +752,11 @@ Public Class frmPrincipal
     End Sub
 
     Public Function obtenerNombreBD() As String
-        Dim bd As String = ""
+        Dim nombreBd As String = ""
 
-        bd = Split(IO.Path.GetFileName(Principal.con.DataSource), ".")(0)
+        nombreBd = Split(IO.Path.GetFileName(Principal.con.DataSource), ".")(0)
 
-        Return UCase(bd)
+        Return UCase(nombreBd)
 
     End Function
 
