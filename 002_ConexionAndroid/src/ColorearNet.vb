@@ -886,10 +886,10 @@ Public Class ColorearNet
 
             Dim reg As New Regex("[a-z]")
 
-            Dim mensaje As MatchCollection
+            Dim coincidencias As MatchCollection
 
-            mensaje = reg.Matches(LCase(texto))
-            If mensaje.Count > 0 Then
+            coincidencias = reg.Matches(LCase(texto))
+            If coincidencias.Count > 0 Then
                 cadenaTextos.Add(texto)
 
             End If
@@ -952,8 +952,8 @@ Public Class ColorearNet
     End Sub
 
     Private Function ComprobarCargaTextos() As Boolean
-        Dim reslt As Boolean = True
-        Return reslt
+        Dim resultado As Boolean = True
+        Return resultado
     End Function
 
 #End Region
